@@ -36,7 +36,7 @@ Public Class RBT_ShowAnnotations
             doc.Views.Redraw()
 
             ' Refreshing the display tab on the panel in case it is active
-            Ext_BeamCalculation.RhinoBeamTools.RBT_Specific.GetRbtPanel(doc, True).RefreshDisplayTab()
+            RBT_Specific.GetRbtPanel(doc, True).RefreshDisplayTab()
 
         End With
 

@@ -81,7 +81,7 @@ Public Class RBT_ImportSteel4File
                 MsgBox($"Node with the ID {n.id} already exists. A new ID will be created.", MsgBoxStyle.Exclamation, "WARNING")
             End If
             Dim nd As New RhinoBeamTools.RBT_NodeDataClass(doc, nID, Nothing)
-            Dim Sn As RhinoBeamTools.projectModelBcCasesBcCaseBC = p.models.model.bcCases.bcCase.FindByNodeID(nID)
+            Dim Sn As RhinoBeamTools.projectModelBcCasesBcCaseBC = p.models.model.bcCases.bcCase.FindByNodeID(n.id)
             ' Each type is parsed by name into the file's enum, then converted to the node enum by
             ' numeric value. Both enums must keep matching values. An unknown name makes
             ' Enum.Parse throw.
