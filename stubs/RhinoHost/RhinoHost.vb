@@ -10,10 +10,12 @@ Module RhinoHost
 
     <STAThread>
     Sub Main(args As String())
-        Dim doc = If(args.Length > 0, RhinoDoc.Open(args(0)), RhinoDoc.Create())
-        Dim window As New Form With {.Text = "RhinoHost - " & If(doc.Name, "Untitled"), .Width = 280, .Height = 560}
+        Dim window As New Form With {.Width = 280, .Height = 560}
         RhinoApp.MainApplicationWindow = window
+        ' The plug-in is loaded first, so that its data classes are found when the document is read.
         PlugIns.PlugIn.LoadPlugIn(Reflection.Assembly.LoadFrom(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ExtBeamCalculation.dll")))
+        Dim doc = If(args.Length > 0, RhinoDoc.Open(args(0)), RhinoDoc.Create())
+        window.Text = "RhinoHost - " & If(doc.Name, "Untitled")
         For Each id In UI.Panels.GetRegisteredPanelIds()
             UI.Panels.OpenPanel(id)
         Next
