@@ -32,6 +32,7 @@ Public Module Host
                                 _window = New Form
                                 _window.CreateControl()
                                 Dim handle = _window.Handle
+                                RhinoApp.MainApplicationWindow = _window
                                 RhinoDoc.Create()
                                 PlugIn = PlugIns.PlugIn.LoadPlugIn(GetType(RBT_Refresh).Assembly)
                                 ready.Set()

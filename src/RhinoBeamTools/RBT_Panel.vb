@@ -419,42 +419,42 @@ Public Class RBT_Panel
                     _dxeDOF = RBT_NodeDataClass.ConstraintType.various
                 End If
                 If _dxeDOFval <> NodeDataTest.TranslationXVal Then
-                    _dxeDOFval = 9
+                    _dxeDOFval = Double.NaN
                 End If
 
                 If _dyeDOF <> NodeDataTest.TranslationY Then
                     _dyeDOF = RBT_NodeDataClass.ConstraintType.various
                 End If
                 If _dyeDOFval <> NodeDataTest.TranslationYVal Then
-                    _dyeDOFval = 9
+                    _dyeDOFval = Double.NaN
                 End If
 
                 If _dzeDOF <> NodeDataTest.TranslationZ Then
                     _dzeDOF = RBT_NodeDataClass.ConstraintType.various
                 End If
                 If _dzeDOFval <> NodeDataTest.TranslationZVal Then
-                    _dzeDOFval = 9
+                    _dzeDOFval = Double.NaN
                 End If
 
                 If _rxeDOF <> NodeDataTest.RotationX Then
                     _rxeDOF = RBT_NodeDataClass.ConstraintType.various
                 End If
                 If _rxeDOFval <> NodeDataTest.RotationXVal Then
-                    _rxeDOFval = 9
+                    _rxeDOFval = Double.NaN
                 End If
 
                 If _ryeDOF <> NodeDataTest.RotationY Then
                     _ryeDOF = RBT_NodeDataClass.ConstraintType.various
                 End If
                 If _ryeDOFval <> NodeDataTest.RotationYVal Then
-                    _ryeDOFval = 9
+                    _ryeDOFval = Double.NaN
                 End If
 
                 If _rzeDOF <> NodeDataTest.RotationZ Then
                     _rzeDOF = RBT_NodeDataClass.ConstraintType.various
                 End If
                 If _rzeDOFval <> NodeDataTest.RotationZVal Then
-                    _rzeDOFval = 9
+                    _rzeDOFval = Double.NaN
                 End If
 
 

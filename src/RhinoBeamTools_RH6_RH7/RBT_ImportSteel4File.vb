@@ -71,6 +71,8 @@ Public Class RBT_ImportSteel4File
         p = IO.File.ReadAllText(filePath).Deserialize(Of RhinoBeamTools.project)("Impossible to read the data")
 
         RhinoApp.Write("Importing nodes... ")
+        ' The document ID each of the file's node IDs was created with, so that beams join the imported nodes.
+        Dim nodeIDs As New Dictionary(Of Integer, Integer)
         For Each n As RhinoBeamTools.projectModelsModelNode In p.models.model.nodes
             ' nID stays -1 when the file's ID is already in the document. The warning tells the
             ' user a new ID will be created.
@@ -81,6 +83,7 @@ Public Class RBT_ImportSteel4File
                 MsgBox($"Node with the ID {n.id} already exists. A new ID will be created.", MsgBoxStyle.Exclamation, "WARNING")
             End If
             Dim nd As New RhinoBeamTools.RBT_NodeDataClass(doc, nID, Nothing)
+            nodeIDs(n.id) = nd.ID
             Dim Sn As RhinoBeamTools.projectModelBcCasesBcCaseBC = p.models.model.bcCases.bcCase.FindByNodeID(n.id)
             ' Each type is parsed by name into the file's enum, then converted to the node enum by
             ' numeric value. Both enums must keep matching values. An unknown name makes
@@ -106,8 +109,8 @@ Public Class RBT_ImportSteel4File
         RhinoApp.Write("Importing beams... ")
         ' Beams come after all nodes so that both end nodes can be found by ID.
         For Each b As RhinoBeamTools.projectModelsModelBeamsBeam In p.models.model.beams.beam
-            Dim n1R As RhinoObject = RhinoBeamTools.RBT_NodeDataClass.FindNodeObj(b.n1, doc)
-            Dim n2R As RhinoObject = RhinoBeamTools.RBT_NodeDataClass.FindNodeObj(b.n2, doc)
+            Dim n1R As RhinoObject = RhinoBeamTools.RBT_NodeDataClass.FindNodeObj(If(nodeIDs.ContainsKey(b.n1), nodeIDs(b.n1), b.n1), doc)
+            Dim n2R As RhinoObject = RhinoBeamTools.RBT_NodeDataClass.FindNodeObj(If(nodeIDs.ContainsKey(b.n2), nodeIDs(b.n2), b.n2), doc)
             RhinoBeamTools.RBT_BeamDataClass.AddBeamObject(doc, n1R, n2R, True)
         Next
         RhinoApp.WriteLine("Done")
