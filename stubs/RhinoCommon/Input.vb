@@ -33,7 +33,11 @@ Namespace Rhino.Input
                 Dim line = ReadAnswer(String.Format("{0} <{1}>", prompt, outputNumber))
                 If line Is Nothing Then Return Result.Cancel
                 If line = "" AndAlso acceptNothing Then Return Result.Success
-                If Double.TryParse(line, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, outputNumber) Then Return Result.Success
+                Dim value As Double
+                If Double.TryParse(line, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, value) Then
+                    outputNumber = value
+                    Return Result.Success
+                End If
             Loop
         End Function
 

@@ -73,10 +73,17 @@ Namespace Rhino.UI
 
         ''' <summary>A colour name or #RRGGBB; an empty answer keeps the colour.</summary>
         Public Function ShowColorDialog(ByRef color As Drawing.Color, includeButtonColors As Boolean, dialogTitle As String) As Boolean
-            Dim line = RhinoGet.ReadAnswer(dialogTitle)
-            If line Is Nothing Then Return False
-            If line <> "" Then color = Drawing.ColorTranslator.FromHtml(line)
-            Return True
+            Do
+                Dim line = RhinoGet.ReadAnswer(dialogTitle)
+                If line Is Nothing Then Return False
+                If line = "" Then Return True
+                Try
+                    color = Drawing.ColorTranslator.FromHtml(line)
+                    Return True
+                Catch ex As Exception
+                    ' No colour name or #RRGGBB: asked again.
+                End Try
+            Loop
         End Function
     End Module
 

@@ -19,20 +19,56 @@ Module RhinoHost
         For Each id In UI.Panels.GetRegisteredPanelIds()
             UI.Panels.OpenPanel(id)
         Next
-        Dim reader As New Thread(Sub() ReadCommands(window)) With {.IsBackground = True}
-        AddHandler window.Shown, Sub() reader.Start()
+        ' One reader of standard input fills a queue; the window's thread takes each line, as a command
+        ' when it is idle, or as the answer to the prompt it waits in (a typed command's or a panel's).
+        Dim input = Console.In
+        Console.SetIn(New QueuedLines())
+        Dim reader As New Thread(Sub() ReadLines(input, window)) With {.IsBackground = True}
+        AddHandler window.Shown, Sub()
+                                     Console.Write("Command: ")
+                                     reader.Start()
+                                 End Sub
         Application.Run(window)
     End Sub
 
-    Private Sub ReadCommands(window As Form)
-        Do
-            Console.Write("Command: ")
-            Dim line = Console.In.ReadLine()
-            If line Is Nothing OrElse line.Trim() = "Exit" Then Exit Do
-            ' Commands run on the window's thread, where they may read their own prompts.
-            window.Invoke(Sub() Execute(line.Trim()))
-        Loop
-        window.Invoke(Sub() window.Close())
+    Private ReadOnly Lines As New Concurrent.BlockingCollection(Of String)
+    Private Ended As Boolean
+
+    ''' <summary>The host's Console.In: each line comes from the queue; Nothing at the end of input.</summary>
+    Private Class QueuedLines
+        Inherits TextReader
+        Public Overrides Function ReadLine() As String
+            Dim line As String = Nothing
+            Return If(Lines.TryTake(line, Timeout.Infinite), line, Nothing)
+        End Function
+    End Class
+
+    Private Sub ReadLines(input As TextReader, window As Form)
+        Try
+            Do
+                Dim line = input.ReadLine()
+                If line Is Nothing Then Exit Do
+                Lines.Add(line)
+                window.BeginInvoke(New Action(AddressOf RunNextCommand))
+            Loop
+            Lines.CompleteAdding()
+            window.BeginInvoke(New Action(AddressOf window.Close))
+        Catch ex As InvalidOperationException
+            ' The window has closed (Exit).
+        End Try
+    End Sub
+
+    ''' <summary>Runs the next queued line as a command, unless a prompt has taken it already.</summary>
+    Private Sub RunNextCommand()
+        Dim line As String = Nothing
+        If Ended OrElse Not Lines.TryTake(line) Then Return
+        If line.Trim() = "Exit" Then
+            Ended = True
+            CType(RhinoApp.MainApplicationWindow, Form).Close()
+            Return
+        End If
+        Execute(line.Trim())
+        Console.Write("Command: ")
     End Sub
 
     Private Sub Execute(line As String)
