@@ -63,8 +63,10 @@ Public Class RBT_DisplayConduit
                         Annotations.Add(AnInf)
                         ' Dots with empty or whitespace text are skipped.
                         If Not String.IsNullOrWhiteSpace(AnInf.TextDot.Text) Then
+                            Dim transparencyDisabled As Boolean = e.Display.DisplayPipelineAttributes.DisableTransparency
                             e.Display.DisplayPipelineAttributes.DisableTransparency = True
                             DrawDot(e, AnInf)
+                            e.Display.DisplayPipelineAttributes.DisableTransparency = transparencyDisabled
                         End If
                     End If
                 Next

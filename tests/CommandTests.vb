@@ -3,10 +3,11 @@ Public Class CommandTests
     <Fact>
     Public Sub ImportLinesSplitsCrossingCurvesIntoBeamsAndNodes()
         OnUi(Sub(doc)
-                 ImportCurves(doc, New LineCurve(New Point3d(0, 0, 0), New Point3d(10, 0, 0)), New LineCurve(New Point3d(5, -5, 0), New Point3d(5, 5, 0)))
-                 Assert.Equal(5, Nodes(doc).Count)
-                 Assert.Equal(4, Beams(doc).Count)
-                 Assert.Equal(9, doc.Objects.Count())
+                 ' The third curve only touches the first at an end: nothing to split there.
+                 ImportCurves(doc, New LineCurve(New Point3d(0, 0, 0), New Point3d(10, 0, 0)), New LineCurve(New Point3d(5, -5, 0), New Point3d(5, 5, 0)), New LineCurve(New Point3d(10, 0, 0), New Point3d(10, 5, 0)))
+                 Assert.Equal(6, Nodes(doc).Count)
+                 Assert.Equal(5, Beams(doc).Count)
+                 Assert.Equal(11, doc.Objects.Count())
                  Assert.Equal("Beam Calculation::Nodes", doc.Layers(RBT_NodeDataClass.GetNodeLayer(doc, False).Index).FullPath)
              End Sub)
     End Sub
@@ -32,9 +33,11 @@ Public Class CommandTests
                  Beam(doc, Node(doc, 8, 0), Node(doc, 8, 5))
                  Beam(doc, Node(doc, 0, 0), Node(doc, 10, 0))
                  Beam(doc, Node(doc, 5, -5), Node(doc, 5, 5))
+                 ' An end a hair (within the tolerance) across a beam is that end, not a crossing.
+                 Beam(doc, Node(doc, 7, 5), Node(doc, 7, -0.000001))
                  Assert.Equal(Result.Success, Run("RBT_IntersectBeams"))
-                 Assert.Equal(9, Nodes(doc).Count)
-                 Assert.Equal({"0,0 2,0", "2,0 2,5", "2,0 5,0", "5,-5 5,0", "5,0 5,5", "5,0 8,0", "8,0 10,0", "8,0 8,5"}, Segs(doc))
+                 Assert.Equal(11, Nodes(doc).Count)
+                 Assert.Equal({"0,0 2,0", "2,0 2,5", "2,0 5,0", "5,-5 5,0", "5,0 5,5", "5,0 7,0", "7,0 7,5", "7,0 8,0", "8,0 10,0", "8,0 8,5"}, Segs(doc))
              End Sub)
     End Sub
 
@@ -50,6 +53,12 @@ Public Class CommandTests
                  Run("RBT_MergeDuplicateNodes", "0.1")
                  Assert.Equal(2, Nodes(doc).Count)
                  Assert.Equal(Label(a), Data(bf).Label1stNode)
+                 ' A chain: the middle node is merged into the first; the last, too far from the first, stays.
+                 Dim c1 = Node(doc, 20, 0), c2 = Node(doc, 20, 0.0008), c3 = Node(doc, 20, 0.0016)
+                 Dim bc = Beam(doc, c3, b), last = Label(c3)
+                 Run("RBT_MergeDuplicateNodes", "")
+                 Assert.Equal(4, Nodes(doc).Count)
+                 Assert.Equal(last, Data(bc).Label1stNode)
              End Sub)
     End Sub
 
@@ -72,6 +81,10 @@ Public Class CommandTests
                  Assert.Equal({ab.Id, ad.Id, dg.Id}, RBT_BeamDataClass.GetExistingRBTBeams(doc).Select(Function(o) o.Id))
                  Assert.Equal(Label(a), Data(ad).Label1stNode)
                  Assert.Equal(New Point3d(12, 0, 0), DirectCast(ab.Geometry, LineCurve).Line.To)
+                 ' Each of the three beams counts once against the limit.
+                 DirectCast(b.Geometry, Point).Location = New Point3d(14, 0, 0)
+                 RBT_BeamDataClass.UpdateEveryBeamPositions(doc, 3)
+                 Assert.Equal(New Point3d(14, 0, 0), DirectCast(ab.Geometry, LineCurve).Line.To)
              End Sub)
     End Sub
 
@@ -84,6 +97,8 @@ Public Class CommandTests
                  copy.Label = Data(bc).Label
                  copy.WriteToObject(ca)
                  doc.Objects.Delete(c, True)
+                 ' A copied beam (same label, same nodes) is deleted as a duplicate, and so not reported.
+                 doc.Objects.Add(ab.DuplicateGeometry(), ab.Attributes.Duplicate())
                  Assert.Equal({bc.Id, ca.Id}, RBT_BeamDataClass.DetectBeamsErrors(doc).Select(Function(o) o.Id))
                  Assert.Equal(ObjectColorSource.ColorFromObject, bc.Attributes.ColorSource)
                  Assert.Equal(Drawing.Color.Red.ToArgb(), bc.Attributes.ObjectColor.ToArgb())

@@ -99,6 +99,10 @@ Public Class ExportTests
         bcs.bc(0).id = 3
         bcs.AddBoundaryConditions({4}, F, F, F, F, F, F, 0.5, 0, 0, 0, 0, 0)
         Assert.Equal({3, 2, 1}, bcs.bc.Select(Function(b) b.id))
+        ' Values left unset (NaN) match too.
+        bcs.AddBoundaryConditions({5}, R, R, R, R, R, R)
+        bcs.AddBoundaryConditions({6}, R, R, R, R, R, R)
+        Assert.Equal("5,6", bcs.bc.Last().nodes)
         Assert.Equal(3, bcs.FindByNodeID(2).id)
         Dim unlisted = bcs.FindByNodeID(9)
         Assert.Equal(-1, unlisted.id)
@@ -115,6 +119,20 @@ Public Class ExportTests
                  Assert.Equal(Result.Failure, RunAnswering({"OK"}, "RBT_Export"))
                  Assert.Equal({"WARNING", "ERROR"}, _captions)
                  Assert.Empty(Directory.GetFiles(_folder))
+             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub FailedExportReportsFailureAndTurnsSelectionEventsBackOn()
+        OnUi(Sub(doc)
+                 Frame(doc)
+                 Dim target = Path.Combine(_folder, New String("x"c, 300) & ".steel")
+                 Assert.Equal(Result.Failure, RunAnswering({target}, "RBT_Export"))
+                 ' A copied node shares its ID: the RDM7 numbering throws, and the events are on again.
+                 Dim node = RBT_NodeDataClass.GetExistingRBTNodes(doc)(0)
+                 doc.Objects.Add(node.DuplicateGeometry(), node.Attributes.Duplicate())
+                 Assert.Throws(Of ArgumentException)(Function() RunAnswering({}, "RBT_Export"))
+                 Assert.True(CBool(GetType(project).Assembly.GetType("Ext_BeamCalculation.My.MySettings").GetProperty("Default").GetValue(Nothing)("EventHandlerEnabledStatus")))
              End Sub)
     End Sub
 
@@ -176,9 +194,7 @@ Public Class ExportTests
             Try
                 RunAnswering = Run(name, answers)
             Catch ex As ComponentModel.Win32Exception When name = "RBT_Export"
-                ' Its last line hands the written file to the system opener, which this Mono refuses; the
-                ' selection events it turned off are turned on again, as the command would have.
-                InModule("RBT_EventManagement", "SetSelectDeselectEventsStatus", True)
+                ' Its last line hands the written file to the system opener, which this Mono refuses.
                 RunAnswering = Result.Success
             End Try
         End Using

@@ -76,15 +76,13 @@ Public Class PanelTests
         Return DirectCast(GetType(RBT_Panel).Assembly.GetType("Ext_BeamCalculation.My.MySettings").GetProperty("Default").GetValue(Nothing), ApplicationSettingsBase)
     End Function
 
-    ''' <summary>The settings' defaults, shown on the panel (twice: a refresh saves its half-set controls).</summary>
+    ''' <summary>The settings' defaults, shown on the panel.</summary>
     Private Shared Sub Defaults()
-        For i = 1 To 2
-            For Each p In "ShowAnnotation=True ShowNodesLabels=True ShowNodesConstraints=True ShowPreview=False ShowLocalAxis=True AnnotationHeight=10 AnnotationOffset=20 ColorFree=Green ColorFixed=Red ColorRotationFixed=Orange ColorTranslationFixed=Blue ColorOthers=Gray".Split(" "c)
-                Dim kv = p.Split("="c), t = Settings().Properties(kv(0)).PropertyType
-                Settings()(kv(0)) = If(t Is GetType(Drawing.Color), Drawing.Color.FromName(kv(1)), Convert.ChangeType(kv(1), t))
-            Next
-            Panel()?.RefreshDisplayTab()
+        For Each p In "ShowAnnotation=True ShowNodesLabels=True ShowNodesConstraints=True ShowPreview=False ShowLocalAxis=True AnnotationHeight=10 AnnotationOffset=20 ColorFree=Green ColorFixed=Red ColorRotationFixed=Orange ColorTranslationFixed=Blue ColorOthers=Gray".Split(" "c)
+            Dim kv = p.Split("="c), t = Settings().Properties(kv(0)).PropertyType
+            Settings()(kv(0)) = If(t Is GetType(Drawing.Color), Drawing.Color.FromName(kv(1)), Convert.ChangeType(kv(1), t))
         Next
+        Panel()?.RefreshDisplayTab()
     End Sub
 #End Region
 
@@ -102,6 +100,12 @@ Public Class PanelTests
             PickDoF(4, "RadioButtonSpring")
             Ctl(Of NumericUpDown)("NUD_ConstraintValue").Value = 2.5D
             Assert.Equal("t000.r020 2.5,t111.r121 2.5", String.Join(",", Nodes(doc).Select(Function(d) d.ToString(False, True) & " " & d.RotationYVal)))
+            ' An arrow key moves the selection between KeyDown and KeyUp: the DoF shown is the one reached (RX, various).
+            Dim key = Sub(name As String) GetType(Control).GetMethod(name, BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(Ctl(Of ListBox)("NodeListBoxDOF"), {New KeyEventArgs(Keys.Up)})
+            key("OnKeyDown")
+            Ctl(Of ListBox)("NodeListBoxDOF").SelectedIndex = 3
+            key("OnKeyUp")
+            Assert.False(Ctl(Of RadioButton)("RadioButtonSpring").Checked)
             Click("ButtonRotFixed")
             Assert.Equal("Fixed,RotationFixed", Codes(doc))
             Click("ButtonTransFixed")
@@ -172,7 +176,11 @@ Public Class PanelTests
             Ctl(Of NumericUpDown)("NUD_TextOffset").Value = -5
             Click("ButtonColorFreeNodes", "#102030")
             Settings().Reload()
-            Assert.Equal("True False False 12 -5 #102030", String.Join(" ", "ShowPreview ShowLocalAxis ShowNodesConstraints AnnotationHeight AnnotationOffset".Split(" "c).Select(Function(s) Settings()(s).ToString())) & " " & Drawing.ColorTranslator.ToHtml(Settings()("ColorFree")))
+            Dim saved = Function() String.Join(" ", "ShowPreview ShowLocalAxis ShowNodesConstraints AnnotationHeight AnnotationOffset".Split(" "c).Select(Function(s) Settings()(s).ToString())) & " " & Drawing.ColorTranslator.ToHtml(Settings()("ColorFree"))
+            Assert.Equal("True False False 12 -5 #102030", saved())
+            ' A new panel loads the stored settings and saves none of its designer values over them.
+            Call New RBT_Panel().Dispose()
+            Assert.Equal("True False False 12 -5 #102030", saved())
             Dim items = doc.Views.ActiveView.DrawnItems
             Assert.Equal("Dot Dot Brep Brep Brep", String.Join(" ", items.Select(Function(i) i.Kind)))
             Assert.Equal("#1 #102030", items(0).Text & " " & Drawing.ColorTranslator.ToHtml(items(0).Color))
@@ -213,7 +221,7 @@ Public Class PanelTests
             Defaults()
             Assert.Equal("Dot #1  (Fixed) Red|Dot #2  (Free) Green", String.Join("|", items.Where(Function(i) i.Kind = "Dot").Select(Function(i) i.Kind & " " & i.Text & " " & i.Color.Name)))
             Assert.Equal("Arrow Arrow Arrow Text X Text Y Text Z", String.Join(" ", items.Where(Function(i) i.Kind = "Arrow" OrElse i.Kind = "Text").Select(Function(i) (i.Kind & " " & i.Text).Trim())))
-            Assert.Equal(3, items.Where(Function(i) i.Kind = "Brep").Count())
+            Assert.Equal({0.65, 0.65, 0.65}, items.Where(Function(i) i.Kind = "Brep").Select(Function(i) i.Transparency))
             Ext_BeamCalculation.RBT_Display.StopDrawingOverlay(doc)
             Dim stopped = doc.Views.ActiveView.DrawnItems.Count
             Ext_BeamCalculation.RBT_Display.DrawOverlay(doc)
@@ -239,6 +247,8 @@ Public Class PanelTests
             Dim copyN = NodeObjs(opened)(0).Attributes.Duplicate().UserData.Find(GetType(RBT_NodeDataClass))
             Dim copyB = BeamObjs(opened)(0).Attributes.Duplicate().UserData.Find(GetType(RBT_BeamDataClass))
             Assert.Equal("1 t211.r111 3.5 1 1 2 30 S", show(copyN, copyB))
+            DirectCast(copyB, RBT_BeamDataClass).AddToSet("T")
+            Assert.Equal({"S"}, Beams(opened)(0).Sets)
         End Sub)
     End Sub
 #End Region

@@ -374,13 +374,13 @@ Public Class RBT_BeamDataClass
         Dim _beamData = TryCast(source, RBT_BeamDataClass)
 
         ' Only the stored fields are copied. CurveObj is filled in later by GetRBTBeamData, and
-        ' the Sets list instance is shared with the source.
+        ' the Sets list is copied, so each beam keeps its own sets.
         If _beamData IsNot Nothing Then
             Me._Label = _beamData.Label
             Me._Label1stNode = _beamData.Label1stNode
             Me._Label2ndNode = _beamData.Label2ndNode
             Me._Angle = _beamData.Angle
-            Me._Sets = _beamData.Sets
+            Me._Sets = New List(Of String)(_beamData.Sets)
         End If
     End Sub
 
@@ -649,10 +649,11 @@ Public Class RBT_BeamDataClass
 
         ' Then we have to check for other nodes also
         Dim _BeamList As New List(Of RhinoObject)
-        ' Adds every existing beam that touches one of the given nodes. A beam can appear more
-        ' than once, and the limit check below counts such repeats.
+        ' Adds every existing beam that touches one of the given nodes, once: a beam already in
+        ' the list is not added again, so the limit check below counts each beam once.
         _BeamList.AddRange(BeamObjList)
         For Each _BoxObj In ExistingBeams
+            If _BeamList.Contains(_BoxObj) Then Continue For
             Dim _BeamData As RBT_BeamDataClass = GetRBTBeamData(_BoxObj)
             For Each _node In NodeObjList
                 Dim _NodeData = RBT_NodeDataClass.GetRBTNodeData(_node)
@@ -785,6 +786,8 @@ Public Class RBT_BeamDataClass
             End If
         Next
         StatusBar.HideProgressMeter()
+        ' The deleted duplicates leave the list, so the next steps see only the beams kept.
+        _AllBeams = RBT_BeamDataClass.GetExistingRBTBeams(doc)
 
         'Checking for unconnected beams self-destruction
         '-----------------------------------------------
@@ -809,6 +812,7 @@ Public Class RBT_BeamDataClass
                 doc.Objects.Delete(BeamObj, False)
             End If
         Next
+        _AllBeams = RBT_BeamDataClass.GetExistingRBTBeams(doc)
         'Finally, we can procced with duplicated detection-destruction
         '---------------------------------------------------------------
         Dim _List1 As New List(Of Integer)
@@ -856,6 +860,7 @@ Public Class RBT_BeamDataClass
         RBT_Common.CreateRBTLayers(doc)
 
         'Disable beams preselect
+        Dim _ActualSelectEventStatus As Boolean = My.Settings.EventHandlerEnabledStatus
         RBT_EventManagement.SetSelectDeselectEventsStatus(False)
 
         ' The whole reversal is one undo step. A zero id means no record was started, so it is
@@ -901,7 +906,7 @@ Public Class RBT_BeamDataClass
         End If
 
         'Reenable beams preselect
-        RBT_EventManagement.SetSelectDeselectEventsStatus(True)
+        RBT_EventManagement.SetSelectDeselectEventsStatus(_ActualSelectEventStatus)
 
         ' A single failed beam makes the whole call report Failure, while the other beams stay
         ' reversed.
@@ -934,7 +939,7 @@ Public Class RBT_BeamDataClass
 
         'if everythingis allright, then we can proceed
         '1-first check if the nodes are attached to anything
-        If _Node1.RotationX = RBT_NodeDataClass.ConstraintType.free AndAlso _Node1.RotationY = RBT_NodeDataClass.ConstraintType.free AndAlso _Node1.RotationZ = RBT_NodeDataClass.ConstraintType.free AndAlso _Node1.TranslationX = RBT_NodeDataClass.ConstraintType.free AndAlso _Node1.TranslationX = RBT_NodeDataClass.ConstraintType.free AndAlso _Node1.TranslationX = RBT_NodeDataClass.ConstraintType.free Then
+        If _Node1.RotationX = RBT_NodeDataClass.ConstraintType.free AndAlso _Node1.RotationY = RBT_NodeDataClass.ConstraintType.free AndAlso _Node1.RotationZ = RBT_NodeDataClass.ConstraintType.free AndAlso _Node1.TranslationX = RBT_NodeDataClass.ConstraintType.free AndAlso _Node1.TranslationY = RBT_NodeDataClass.ConstraintType.free AndAlso _Node1.TranslationZ = RBT_NodeDataClass.ConstraintType.free Then
             Return "NULL"
         End If
 
@@ -1133,9 +1138,9 @@ Public Class RBT_BeamDataClass
         'The user has to pick the End point Node objects
         Dim _NodeObjects As New RBT_NodeDataClass.GetNodeObject
         _NodeObjects.SetCommandPrompt("Please select the beam nodes")
-        _NodeObjects.GetMultiple(2, -1)
         _NodeObjects.DisablePreSelect()
         _NodeObjects.SubObjectSelect = False
+        _NodeObjects.GetMultiple(2, -1)
 
         ' Only the first two picked nodes are used.
         If _NodeObjects.CommandResult <> Result.Success Then Return Nothing

@@ -64,19 +64,19 @@ Module RBT_BeamIntersectionSolver
                         ' The crossing point is taken on the first line.
                         NewIntersectedBeam.Intersection = BeamLine1.PointAt(Param1)
                         NewIntersectedBeam.NodeIntersectionLabel = ""
-                        ' Endpoint checks use exact Point3d equality, not Tolerance. In this
+                        ' A crossing within Tolerance of a beam end counts as that end. In this
                         ' branch the crossing is inside both beams, so both get split.
-                        If (BeamLine1.PointAt(Param1).Equals(BeamLine1.From) = False AndAlso BeamLine1.PointAt(Param1).Equals(BeamLine1.To) = False) AndAlso (BeamLine2.PointAt(Param2).Equals(BeamLine2.From) = False AndAlso BeamLine2.PointAt(Param2).Equals(BeamLine2.To) = False) Then
+                        If (BeamLine1.PointAt(Param1).EpsilonEquals(BeamLine1.From, Tolerance) = False AndAlso BeamLine1.PointAt(Param1).EpsilonEquals(BeamLine1.To, Tolerance) = False) AndAlso (BeamLine2.PointAt(Param2).EpsilonEquals(BeamLine2.From, Tolerance) = False AndAlso BeamLine2.PointAt(Param2).EpsilonEquals(BeamLine2.To, Tolerance) = False) Then
                             ListIntersections.Add(NewIntersectedBeam)
                         Else
                             ' Here the first beam's end lies on the second beam's interior. That
                             ' end's node label is reused and only the second beam is split.
-                            If (BeamLine1.PointAt(Param1).Equals(BeamLine1.From) = False AndAlso BeamLine1.PointAt(Param1).Equals(BeamLine1.To)) AndAlso (BeamLine2.PointAt(Param2).Equals(BeamLine2.From) = False AndAlso BeamLine2.PointAt(Param2).Equals(BeamLine2.To) = False) Then
+                            If (BeamLine1.PointAt(Param1).EpsilonEquals(BeamLine1.From, Tolerance) = False AndAlso BeamLine1.PointAt(Param1).EpsilonEquals(BeamLine1.To, Tolerance)) AndAlso (BeamLine2.PointAt(Param2).EpsilonEquals(BeamLine2.From, Tolerance) = False AndAlso BeamLine2.PointAt(Param2).EpsilonEquals(BeamLine2.To, Tolerance) = False) Then
                                 NewIntersectedBeam.NodeIntersectionLabel = CStr(RBT_BeamDataClass.GetRBTBeamData(ListRBTBeams(i)).Label2ndNode)
                                 NewIntersectedBeam.FirstBeam = Nothing
                                 ListIntersections.Add(NewIntersectedBeam)
                             Else
-                                If (BeamLine1.PointAt(Param1).Equals(BeamLine1.From) AndAlso BeamLine1.PointAt(Param1).Equals(BeamLine1.To) = False) AndAlso (BeamLine2.PointAt(Param2).Equals(BeamLine2.From) = False AndAlso BeamLine2.PointAt(Param2).Equals(BeamLine2.To) = False) Then
+                                If (BeamLine1.PointAt(Param1).EpsilonEquals(BeamLine1.From, Tolerance) AndAlso BeamLine1.PointAt(Param1).EpsilonEquals(BeamLine1.To, Tolerance) = False) AndAlso (BeamLine2.PointAt(Param2).EpsilonEquals(BeamLine2.From, Tolerance) = False AndAlso BeamLine2.PointAt(Param2).EpsilonEquals(BeamLine2.To, Tolerance) = False) Then
                                     NewIntersectedBeam.NodeIntersectionLabel = CStr(RBT_BeamDataClass.GetRBTBeamData(ListRBTBeams(i)).Label1stNode)
                                     NewIntersectedBeam.FirstBeam = Nothing
                                     ListIntersections.Add(NewIntersectedBeam)
@@ -84,14 +84,14 @@ Module RBT_BeamIntersectionSolver
                                     ' Here the second beam's end lies on the first beam's
                                     ' interior. That end's node label is reused and only the first
                                     ' beam is split.
-                                    If (BeamLine1.PointAt(Param1).Equals(BeamLine1.From) = False AndAlso BeamLine1.PointAt(Param1).Equals(BeamLine1.To) = False) AndAlso (BeamLine2.PointAt(Param2).Equals(BeamLine2.From) AndAlso BeamLine2.PointAt(Param2).Equals(BeamLine2.To) = False) Then
+                                    If (BeamLine1.PointAt(Param1).EpsilonEquals(BeamLine1.From, Tolerance) = False AndAlso BeamLine1.PointAt(Param1).EpsilonEquals(BeamLine1.To, Tolerance) = False) AndAlso (BeamLine2.PointAt(Param2).EpsilonEquals(BeamLine2.From, Tolerance) AndAlso BeamLine2.PointAt(Param2).EpsilonEquals(BeamLine2.To, Tolerance) = False) Then
                                         NewIntersectedBeam.NodeIntersectionLabel = CStr(RBT_BeamDataClass.GetRBTBeamData(ListRBTBeams(j)).Label1stNode)
                                         NewIntersectedBeam.SecondBeam = Nothing
                                         ListIntersections.Add(NewIntersectedBeam)
                                     Else
                                         ' Any other case, such as beams meeting end to end, is not
                                         ' listed.
-                                        If (BeamLine1.PointAt(Param1).Equals(BeamLine1.From) = False AndAlso BeamLine1.PointAt(Param1).Equals(BeamLine1.To) = False) AndAlso (BeamLine2.PointAt(Param2).Equals(BeamLine2.From) = False AndAlso BeamLine2.PointAt(Param2).Equals(BeamLine2.To)) Then
+                                        If (BeamLine1.PointAt(Param1).EpsilonEquals(BeamLine1.From, Tolerance) = False AndAlso BeamLine1.PointAt(Param1).EpsilonEquals(BeamLine1.To, Tolerance) = False) AndAlso (BeamLine2.PointAt(Param2).EpsilonEquals(BeamLine2.From, Tolerance) = False AndAlso BeamLine2.PointAt(Param2).EpsilonEquals(BeamLine2.To, Tolerance)) Then
                                             NewIntersectedBeam.NodeIntersectionLabel = CStr(RBT_BeamDataClass.GetRBTBeamData(ListRBTBeams(j)).Label2ndNode)
                                             NewIntersectedBeam.SecondBeam = Nothing
                                             ListIntersections.Add(NewIntersectedBeam)
@@ -182,13 +182,8 @@ Module RBT_BeamIntersectionSolver
                 NextIntersectedBeam.SecondBeam.CommitChanges()
             End If
 
-            ' Example: Count 2 returns True and the caller rescans. Count 1 returns False, so this
-            ' last split ends the loop and is not counted in iCount.
-            If ListIntersectedBeams.Count = 1 Then
-                Return False
-            Else
-                Return True
-            End If
+            ' Every split is counted; the caller rescans and stops when none is left.
+            Return True
         End If
     End Function
 

@@ -158,7 +158,7 @@ Public Class RBT_ImportLines
                 Else
                     ' If Split returns nothing, the unsplit curve is kept, so no piece is lost.
                     Dim SplittedCurvesList() As Rhino.Geometry.Curve = GeomLine.Split(IntersectionParameters)
-                    If SplittedCurvesList.Length = 0 Then
+                    If SplittedCurvesList Is Nothing OrElse SplittedCurvesList.Length = 0 Then
                         CurveList.Add(GeomLine)
                     Else
                         CurveList.AddRange(SplittedCurvesList)

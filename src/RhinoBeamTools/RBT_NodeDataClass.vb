@@ -407,10 +407,9 @@ Public Class RBT_NodeDataClass
         _RotXVal = node.RotationXVal
         _RotYVal = node.RotationYVal
         _RotZVal = node.RotationZVal
-        ' The duplicate receives the same list instance as the source, not a copy, so a reference
-        ' added to one shows in the other. The point object and the annotation colour are not
-        ' carried over.
-        _BeamReferences = node.BeamReferences
+        ' The duplicate receives a copy of the source's list, so each node keeps its own beam
+        ' references. The point object and the annotation colour are not carried over.
+        _BeamReferences = New List(Of Integer)(node.BeamReferences)
     End Sub
 
     Public Overrides ReadOnly Property ShouldWrite As Boolean
@@ -679,6 +678,7 @@ Public Class RBT_NodeDataClass
         ' was already handled is never grouped again. Nodes sharing the current node's label are
         ' left out.
         For Each ExistingNode As RhinoObject In GetExistingRBTNodes(doc)
+            If AlreadyChecked.Contains(GetRBTNodeData(ExistingNode).ID) Then Continue For
             If ExistingNode.ObjectType <> ObjectType.Point Then Continue For
             Dim CurrentPoint As Point = TryCast(ExistingNode.Geometry, Point)
             If CurrentPoint Is Nothing Then Continue For

@@ -528,7 +528,7 @@ Public Class RBT_Panel
 
     End Sub
 
-    Private Sub Nodes_UpdateFromListBoxSelection(sender As Object, e As EventArgs) Handles NodeListBoxDOF.Click, NodeListBoxDOF.KeyDown
+    Private Sub Nodes_UpdateFromListBoxSelection(sender As Object, e As EventArgs) Handles NodeListBoxDOF.Click, NodeListBoxDOF.KeyUp
 
         'update the radio buttons and the num up down from the selected item of the listbox
 
@@ -886,11 +886,11 @@ Public Class RBT_Panel
                     LabelZVector.Text = "*Various*"
                 End If
 
-                If Me.Label1stNode.Text <> BeamDataMulti.Label1stNode.ToString Then
+                If BeamData1.Label1stNode <> BeamDataMulti.Label1stNode Then
                     Label1stNode.Text = "*Various*"
                 End If
 
-                If Me.Label2ndNode.Text <> BeamDataMulti.Label2ndNode.ToString Then
+                If BeamData1.Label2ndNode <> BeamDataMulti.Label2ndNode Then
                     Label2ndNode.Text = "*Various*"
                 End If
 
@@ -1106,11 +1106,18 @@ Public Class RBT_Panel
 #Region "TabDisplay"
 
     ''' <summary>
+    ''' True while the display controls are set from the designer and then from the settings, so
+    ''' that the ValueChanged they raise saves no half-loaded value over a stored one.
+    ''' </summary>
+    Private _LoadingDisplayTab As Boolean = True
+
+    ''' <summary>
     ''' The NumericUpDown Value assignments throw if a stored setting is out of range: text height
-    ''' must be 2.6 to 30, offset -1000 to 1000. They also raise ValueChanged, which saves the
-    ''' settings again. The check boxes use Click, so setting Checked does not.
+    ''' must be 2.6 to 30, offset -1000 to 1000. They also raise ValueChanged, which saves nothing
+    ''' while the tab is loading. The check boxes use Click, so setting Checked does not.
     ''' </summary>
     Public Sub RefreshDisplayTab()
+        _LoadingDisplayTab = True
 
         ''beam display settings
 
@@ -1131,10 +1138,12 @@ Public Class RBT_Panel
         Me.ButtonColorTraFixedNodes.BackColor = My.Settings.ColorTranslationFixed
 
         Me.ButtonColorOtherNodes.BackColor = My.Settings.ColorOthers
+        _LoadingDisplayTab = False
 
     End Sub
 
     Private Sub DisplaySettingsChanged(sender As Object, e As EventArgs) Handles CheckBoxShowPreview.Click, NUD_TextHeight.ValueChanged, NUD_TextOffset.ValueChanged, CheckBoxEnableNodesAnnotations.Click, CheckBoxShowNodesConstraints.Click, CheckBoxShowNodesLabels.Click, CheckBoxShowAxis.Click
+        If _LoadingDisplayTab Then Return
 
         My.Settings.ShowPreview = CheckBoxShowPreview.Checked
         My.Settings.ShowLocalAxis = CheckBoxShowAxis.Checked

@@ -93,7 +93,7 @@ Public Class projectModelsModelPartitionSetSubset
     Private beamsField As String
 
     Public Sub New(ID As Integer, Items() As Integer, Name As String, Color As String)
-        colField = "#FFDAA5200"
+        colField = "#FFDAA520"
         ' Beam IDs are kept as one comma-joined string, so {4,7,9} gives "4,7,9". An empty array
         ' gives "", and a null one throws.
         beamsField = String.Join(",", Items)
@@ -105,10 +105,10 @@ Public Class projectModelsModelPartitionSetSubset
     ''' Used by XmlSerializer.
     ''' </summary>
     Public Sub New()
-        colField = "#FFDAA5200"
+        colField = "#FFDAA520"
         beamsField = ""
         nameField = "UnNamed"
-        col = "#FFDAA5200"
+        col = "#FFDAA520"
         idField = 0
     End Sub
 
@@ -288,20 +288,21 @@ Public Class projectModelBcCasesBcCase
         ' that element) makes the lookup throw. The message is shown, the index stays -1, and a
         ' new BC is appended instead of merging.
         Try
-            ' A BC is reused only when all six constraint types and all six values match. The node
-            ' list is then extended instead of a new entry being created.
+            ' A BC is reused only when all six constraint types and all six values match (Equals, so
+            ' two unset NaN values match). The node list is then extended instead of a new entry
+            ' being created.
             IndexOfExestingBC = BoundaryConditions.FindIndex(Function(i As projectModelBcCasesBcCaseBC) i.rx.type = RX.ToString AndAlso
                                                                  i.ry.type = RY.ToString AndAlso
                                                                  i.rz.type.ToString = RZ.ToString AndAlso
-                                                                 i.rx.value = RXValue AndAlso
-                                                                 i.ry.value = RYValue AndAlso
-                                                                 i.rz.value = RZValue AndAlso
+                                                                 i.rx.value.Equals(RXValue) AndAlso
+                                                                 i.ry.value.Equals(RYValue) AndAlso
+                                                                 i.rz.value.Equals(RZValue) AndAlso
                                                                  i.tx.type = TX.ToString AndAlso
                                                                  i.ty.type = TY.ToString AndAlso
                                                                  i.tz.type = TZ.ToString AndAlso
-                                                                 i.tx.value = TXValue AndAlso
-                                                                 i.ty.value = TYValue AndAlso
-                                                                 i.tz.value = TZValue)
+                                                                 i.tx.value.Equals(TXValue) AndAlso
+                                                                 i.ty.value.Equals(TYValue) AndAlso
+                                                                 i.tz.value.Equals(TZValue))
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, "RBT ERROR - AddBoundaryConditions")
         End Try

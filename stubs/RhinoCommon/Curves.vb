@@ -138,10 +138,10 @@ Namespace Rhino.Geometry
             Return maximumDistance <= 0 OrElse best <= maximumDistance
         End Function
 
-        ''' <summary>Pieces between the given parameters; parameters at the ends are ignored.</summary>
+        ''' <summary>Pieces between the given parameters; parameters at the ends are ignored, and Nothing when none is left (no split).</summary>
         Public Function Split(t As IEnumerable(Of Double)) As Curve()
             Dim cuts = t.Where(Function(x) x > 0.000000001 AndAlso x < DomainLength - 0.000000001).Distinct().OrderBy(Function(x) x).ToList()
-            If cuts.Count = 0 Then Return New Curve() {}
+            If cuts.Count = 0 Then Return Nothing
             cuts.Insert(0, 0)
             cuts.Add(DomainLength)
             Dim pieces As New List(Of Curve)

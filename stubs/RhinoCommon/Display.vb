@@ -18,6 +18,8 @@ Namespace Rhino.Display
         Public Property Color As Drawing.Color
         Public Property TextColor As Drawing.Color
         Public Property Points As Point3d()
+        ''' <summary>A shaded brep's transparency as drawn: 0 while the pipeline has transparency disabled.</summary>
+        Public Property Transparency As Double
     End Class
 
     Public Class DisplayMaterial
@@ -52,6 +54,7 @@ Namespace Rhino.Display
 
         Public Sub DrawBrepShaded(brep As Brep, material As DisplayMaterial)
             Record("Brep", Nothing, material.Diffuse, material.Diffuse, brep.Corners)
+            _items.Last().Transparency = If(DisplayPipelineAttributes.DisableTransparency, 0, material.Transparency)
         End Sub
 
         Public Sub DrawLineArrow(line As Line, color As Drawing.Color, thickness As Integer, arrowSize As Double)

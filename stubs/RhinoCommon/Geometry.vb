@@ -57,6 +57,11 @@ Namespace Rhino.Geometry
             Return (other - Me).Length
         End Function
 
+        ''' <summary>Each coordinate within epsilon of the other's.</summary>
+        Public Function EpsilonEquals(other As Point3d, epsilon As Double) As Boolean
+            Return Math.Abs(X - other.X) <= epsilon AndAlso Math.Abs(Y - other.Y) <= epsilon AndAlso Math.Abs(Z - other.Z) <= epsilon
+        End Function
+
         Public Sub Transform(xform As Transform)
             Dim p = xform * Me
             X = p.X
