@@ -119,6 +119,9 @@ Public Class ExportTests
                  Assert.Equal(Result.Failure, RunAnswering({"OK"}, "RBT_Export"))
                  Assert.Equal({"WARNING", "ERROR"}, _captions)
                  Assert.Empty(Directory.GetFiles(_folder))
+                 Dim unreadable = Path.Combine(_folder, "text.steel")
+                 File.WriteAllText(unreadable, "not a model")
+                 Assert.Equal(Result.Failure, RunAnswering({"OK", "OK"}, "RBT_ImportSteel4File", unreadable))
              End Sub)
     End Sub
 

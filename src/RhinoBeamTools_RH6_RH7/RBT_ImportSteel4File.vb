@@ -69,6 +69,8 @@ Public Class RBT_ImportSteel4File
         Dim p As RhinoBeamTools.project
 
         p = IO.File.ReadAllText(filePath).Deserialize(Of RhinoBeamTools.project)("Impossible to read the data")
+        ' An unreadable file has been reported by Deserialize and gives no project.
+        If p Is Nothing Then Return Result.Failure
 
         RhinoApp.Write("Importing nodes... ")
         ' The document ID each of the file's node IDs was created with, so that beams join the imported nodes.
