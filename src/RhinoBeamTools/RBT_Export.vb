@@ -45,301 +45,301 @@ Public Class RBT_Export
     RBT_EventManagement.SetSelectDeselectEventsStatus(False)
     ' An exception turns the events on again before it leaves the command.
     Try
-      RhinoApp.WriteLine("Exporting data to Steel software...")
+    RhinoApp.WriteLine("Exporting data to Steel software...")
 
-      ' All three outputs are built before the dialog, whichever format the user later picks.
-      Dim Steel3TextOutput = StartSteel3TextFilling(doc)
-      ' The leading empty entry makes IndexOf return 1-based export positions: with node IDs 17 and
-      ' 42 added in that order, 42 maps to 2. This list is how beam rows refer to their nodes.
-      Dim Nodeslist As List(Of String) = New List(Of String) From {""}
-      ' The header row has no trailing line break. Each node row adds its own leading vbCrLf.
-      Steel3TextOutput &= "[Node]" & vbCrLf & "* Label" & vbTab & "x" & vbTab & "y" & vbTab & "z" & vbTab & "dxeDOF" & vbTab & "val" & vbTab & "dyeDOF" & vbTab & "val" & vbTab & "dzeDOF" & vbTab & "val" & vbTab & "rxeDOF" & vbTab & "val" & vbTab & "ryeDOF" & vbTab & "val" & vbTab & "rzeDOF val"
-      Try
-        For Each ExistingNode As RhinoObject In RBT_NodeDataClass.GetExistingRBTNodes(doc)
-          If ExistingNode.ObjectType = ObjectType.Point Then
-            Dim point_obj = TryCast(ExistingNode.Geometry, Rhino.Geometry.Point)
-            If point_obj Is Nothing Then
-              RhinoApp.WriteLine("Error while casting the object: " & ExistingNode.Id.ToString())
-              Continue For
-            End If
-
-            Dim NodeID = NodesGenerateTextOutput(ExistingNode, point_obj, Steel3TextOutput)
-            Nodeslist.Add(NodeID)
-          Else
-            RhinoApp.WriteLine("Error: This object is not a valid Node: " & ExistingNode.Id.ToString())
-          End If
-        Next
-      Catch ex As Exception
-        MsgBox(ex.Message, vbExclamation, "Error GetExistingRBTNodes()")
-      End Try
-
-
-      ' The leading empty entry gives beams 1-based positions as well, so the [Blkd] sections below
-      ' number beams from 1 in export order, not by stored label.
-      Dim BeamList As List(Of String) = New List(Of String) From {""}
-      'Create the Beams
-      Steel3TextOutput &= vbCrLf & vbCrLf & "[Beam]" & vbCrLf & "* Label" & vbTab & "1stNode" & vbTab & "2ndNode" & vbTab & "Theta" & vbTab & "Type" & vbTab & "1stRigidEnd" & vbTab & "2ndRigidEnd" & vbTab & "DebHinges rx" & vbTab & "ry" & vbTab & "rz" & vbTab & "FinHinges rx" & vbTab & "ry" & vbTab & "rz" & vbTab & "RefAxis" & vbTab & "OverStr" & vbTab & "Hole"
-      Try
-        For Each ExistingBeam As RhinoObject In RBT_BeamDataClass.GetExistingRBTBeams(doc)
-          If ExistingBeam.ObjectType = ObjectType.Curve Then
-            Dim NodeID = BeamsGenerateTextOutput(ExistingBeam, Nodeslist, Steel3TextOutput)
-            BeamList.Add(NodeID)
-          Else
-            RhinoApp.WriteLine("Error: This object is not a valid Beam: " & ExistingBeam.Id.ToString())
-          End If
-        Next
-      Catch ex As Exception
-        MsgBox(ex.Message, vbExclamation, "Error GetExistingRBTBeams()")
-      End Try
-
-      'Add the sets
-      Steel3TextOutput &= vbCrLf & vbCrLf
-
-      ' Starts empty so a failed lookup leaves no [Blkd] sections and no Steel4 sets.
-      Dim SetsList As List(Of String) = New List(Of String)
-      Try
-        SetsList = RBT_BeamDataClass.GetExistingRBTBeamSets(doc)
-      Catch ex As Exception
-        MsgBox(ex.Message, vbExclamation, "Error GetExistingRBTBeamSets()")
-      End Try
-
-      For Each Sets As String In SetsList
-        Steel3TextOutput &= "[Blkd]" & vbCrLf
-        Steel3TextOutput &= Sets & vbCrLf
-        For Each ExistingBeam As RhinoObject In RBT_BeamDataClass.GetExistingRBTBeams(doc)
-          Dim rbtb As RBT_BeamDataClass = RBT_BeamDataClass.GetRBTBeamData(ExistingBeam)
-          If rbtb.Sets.Contains(Sets) Then
-            ' This writes the beam's export position from BeamList, not its stored label. The Steel4
-            ' sets below use the stored label instead.
-            Steel3TextOutput &= BeamList.IndexOf(rbtb.Label.ToString()).ToString() & vbCrLf
-          End If
-        Next
-      Next
-
-      Steel3TextOutput &= vbCrLf & vbCrLf & vbCrLf
-
-      'Add Materials
-      Dim projectMaterials As projectMaterial()
-      ' Read from the folder this assembly's application reports as its directory. A null result
-      ' aborts the command.
-      projectMaterials = Steel4Tools.ReadMaterialsFile(IO.Path.Combine(My.Application.Info.DirectoryPath, "steelMaterials.xml"))
-      If projectMaterials Is Nothing Then
-        RhinoApp.WriteLine("RBT ERROR while reading the projectMaterials")
-        RBT_EventManagement.SetSelectDeselectEventsStatus(True)
-        Return Result.Failure
-      End If
-
-      'Add Properties
-      Dim projectBeamProperties As New projectBeamProperties(New projectBeamPropertiesH() {New projectBeamPropertiesH(New projectBeamPropertiesHTop(0.1, 0.01), New projectBeamPropertiesHBottom(0.2, 0.01), 1, "#FF20B2AA", 1, 0.15, 0.01)})
-
-      'Create the project
-      Dim ModelName = ""
-      ' FileInfo.Name keeps the extension, unlike DocName below.
-      If doc.Name IsNot Nothing Then ModelName = New FileInfo(doc.Name).Name
-      Dim projectModel As New projectModelsModel(ModelName)
-
-      'Add Nodes
-      Dim RBTNodesObjects As List(Of RhinoObject) = New List(Of RhinoObject)
-      Try
-        RBTNodesObjects = RBT_NodeDataClass.GetExistingRBTNodes(doc)
-      Catch ex As Exception
-        MsgBox(ex.Message, vbExclamation, "RBT ERROR - GetExistingRBTNodes()")
-      End Try
-
-      For Each RBTNodeObj As RhinoObject In RBTNodesObjects
-        If RBTNodeObj.ObjectType = ObjectType.Point Then
-          Dim point_obj = TryCast(RBTNodeObj.Geometry, Rhino.Geometry.Point)
+    ' All three outputs are built before the dialog, whichever format the user later picks.
+    Dim Steel3TextOutput = StartSteel3TextFilling(doc)
+    ' The leading empty entry makes IndexOf return 1-based export positions: with node IDs 17 and
+    ' 42 added in that order, 42 maps to 2. This list is how beam rows refer to their nodes.
+    Dim Nodeslist As List(Of String) = New List(Of String) From {""}
+    ' The header row has no trailing line break. Each node row adds its own leading vbCrLf.
+    Steel3TextOutput &= "[Node]" & vbCrLf & "* Label" & vbTab & "x" & vbTab & "y" & vbTab & "z" & vbTab & "dxeDOF" & vbTab & "val" & vbTab & "dyeDOF" & vbTab & "val" & vbTab & "dzeDOF" & vbTab & "val" & vbTab & "rxeDOF" & vbTab & "val" & vbTab & "ryeDOF" & vbTab & "val" & vbTab & "rzeDOF val"
+    Try
+      For Each ExistingNode As RhinoObject In RBT_NodeDataClass.GetExistingRBTNodes(doc)
+        If ExistingNode.ObjectType = ObjectType.Point Then
+          Dim point_obj = TryCast(ExistingNode.Geometry, Rhino.Geometry.Point)
           If point_obj Is Nothing Then
-            RhinoApp.WriteLine("RBT ERROR - while casting the object: " & RBTNodeObj.Id.ToString())
+            RhinoApp.WriteLine("Error while casting the object: " & ExistingNode.Id.ToString())
             Continue For
           End If
-          Dim RBTNodeData = RBT_NodeDataClass.GetRBTNodeData(RBTNodeObj)
 
-          ' Nodes without RBT data are left out of the Steel4 model and the RDM7 numbering.
-          If RBTNodeData Is Nothing Then Continue For
-          'add the new Node with its unique label
-          Try
-            projectModel.AddNode(RBTNodeData.ID, Steel4Tools.ToSteelString(point_obj.Location, doc.ModelUnitSystem, -1), "")
-          Catch ex As Exception
-            MsgBox(ex.Message, vbExclamation, "RBT ERROR - model.AddNode()")
-          End Try
-
-          Try
-            'Add the boundary condition to our structure model
-            projectModel.AddBoundaryConditions(New Integer() {RBTNodeData.ID}, RBTNodeData.TranslationX, RBTNodeData.TranslationY, RBTNodeData.TranslationZ, RBTNodeData.RotationX, RBTNodeData.RotationY, RBTNodeData.RotationZ, RBTNodeData.TranslationXVal, RBTNodeData.TranslationYVal, RBTNodeData.TranslationZVal, RBTNodeData.RotationXVal, RBTNodeData.RotationYVal, RBTNodeData.RotationZVal, RBTNodeObj.Name)
-          Catch ex As Exception
-            MsgBox(ex.Message, vbExclamation, "RBT ERROR - model.AddBoundaryConditions()")
-          End Try
-
+          Dim NodeID = NodesGenerateTextOutput(ExistingNode, point_obj, Steel3TextOutput)
+          Nodeslist.Add(NodeID)
         Else
-          RhinoApp.WriteLine("RBT ERROR - This object is not a valid Node: " & RBTNodeObj.Id.ToString())
+          RhinoApp.WriteLine("Error: This object is not a valid Node: " & ExistingNode.Id.ToString())
         End If
-
       Next
-
-      'Add Beams
-      Try
-        For Each ExistingBeam As RhinoObject In RBT_BeamDataClass.GetExistingRBTBeams(doc)
-          If ExistingBeam.ObjectType = ObjectType.Curve Then
-            Dim rbtb As RBT_BeamDataClass = RBT_BeamDataClass.GetRBTBeamData(ExistingBeam)
-            ' Steel4 takes the local Z vector, while the RDM7 output below takes the local Y vector.
-            projectModel.AddBeam(rbtb.Label, rbtb.Label1stNode, rbtb.Label2ndNode, 1, Steel4Tools.ToSteelString(rbtb.GetLocalVectorZ(), 15))
-          Else
-            RhinoApp.WriteLine("Error: This object is not a valid Beam: " & ExistingBeam.Id.ToString())
-          End If
-        Next
-      Catch ex As Exception
-        MsgBox(ex.Message, vbExclamation, "Error GetExistingRBTBeams()")
-      End Try
+    Catch ex As Exception
+      MsgBox(ex.Message, vbExclamation, "Error GetExistingRBTNodes()")
+    End Try
 
 
-      'Add the sets
-      For Each Sets As String In SetsList
-        Dim newSets As New List(Of Integer)
-        For Each ExistingBeam As RhinoObject In RBT_BeamDataClass.GetExistingRBTBeams(doc)
-          Dim rbtb As RBT_BeamDataClass = RBT_BeamDataClass.GetRBTBeamData(ExistingBeam)
-          If rbtb.Sets.Contains(Sets) Then
-            newSets.Add(rbtb.Label)
-          End If
-        Next
-        ' Steel4 sets list stored beam labels, not export positions.
-        projectModel.AddSet(newSets.ToArray, Sets, "#FFDAA520", 1)
+    ' The leading empty entry gives beams 1-based positions as well, so the [Blkd] sections below
+    ' number beams from 1 in export order, not by stored label.
+    Dim BeamList As List(Of String) = New List(Of String) From {""}
+    'Create the Beams
+    Steel3TextOutput &= vbCrLf & vbCrLf & "[Beam]" & vbCrLf & "* Label" & vbTab & "1stNode" & vbTab & "2ndNode" & vbTab & "Theta" & vbTab & "Type" & vbTab & "1stRigidEnd" & vbTab & "2ndRigidEnd" & vbTab & "DebHinges rx" & vbTab & "ry" & vbTab & "rz" & vbTab & "FinHinges rx" & vbTab & "ry" & vbTab & "rz" & vbTab & "RefAxis" & vbTab & "OverStr" & vbTab & "Hole"
+    Try
+      For Each ExistingBeam As RhinoObject In RBT_BeamDataClass.GetExistingRBTBeams(doc)
+        If ExistingBeam.ObjectType = ObjectType.Curve Then
+          Dim NodeID = BeamsGenerateTextOutput(ExistingBeam, Nodeslist, Steel3TextOutput)
+          BeamList.Add(NodeID)
+        Else
+          RhinoApp.WriteLine("Error: This object is not a valid Beam: " & ExistingBeam.Id.ToString())
+        End If
       Next
+    Catch ex As Exception
+      MsgBox(ex.Message, vbExclamation, "Error GetExistingRBTBeams()")
+    End Try
 
-      ' This runs before the save dialog, so an invalid model never prompts for a path.
-      If Not projectModel.IsValid() Then
-        MsgBox("The model must contain at least two nodes and one beam!", vbExclamation, "ERROR")
-        RBT_EventManagement.SetSelectDeselectEventsStatus(True)
-        Return Result.Failure
+    'Add the sets
+    Steel3TextOutput &= vbCrLf & vbCrLf
+
+    ' Starts empty so a failed lookup leaves no [Blkd] sections and no Steel4 sets.
+    Dim SetsList As List(Of String) = New List(Of String)
+    Try
+      SetsList = RBT_BeamDataClass.GetExistingRBTBeamSets(doc)
+    Catch ex As Exception
+      MsgBox(ex.Message, vbExclamation, "Error GetExistingRBTBeamSets()")
+    End Try
+
+    For Each Sets As String In SetsList
+      Steel3TextOutput &= "[Blkd]" & vbCrLf
+      Steel3TextOutput &= Sets & vbCrLf
+      For Each ExistingBeam As RhinoObject In RBT_BeamDataClass.GetExistingRBTBeams(doc)
+        Dim rbtb As RBT_BeamDataClass = RBT_BeamDataClass.GetRBTBeamData(ExistingBeam)
+        If rbtb.Sets.Contains(Sets) Then
+          ' This writes the beam's export position from BeamList, not its stored label. The Steel4
+          ' sets below use the stored label instead.
+          Steel3TextOutput &= BeamList.IndexOf(rbtb.Label.ToString()).ToString() & vbCrLf
+        End If
+      Next
+    Next
+
+    Steel3TextOutput &= vbCrLf & vbCrLf & vbCrLf
+
+    'Add Materials
+    Dim projectMaterials As projectMaterial()
+    ' Read from the folder this assembly's application reports as its directory. A null result
+    ' aborts the command.
+    projectMaterials = Steel4Tools.ReadMaterialsFile(IO.Path.Combine(My.Application.Info.DirectoryPath, "steelMaterials.xml"))
+    If projectMaterials Is Nothing Then
+      RhinoApp.WriteLine("RBT ERROR while reading the projectMaterials")
+      RBT_EventManagement.SetSelectDeselectEventsStatus(True)
+      Return Result.Failure
+    End If
+
+    'Add Properties
+    Dim projectBeamProperties As New projectBeamProperties(New projectBeamPropertiesH() {New projectBeamPropertiesH(New projectBeamPropertiesHTop(0.1, 0.01), New projectBeamPropertiesHBottom(0.2, 0.01), 1, "#FF20B2AA", 1, 0.15, 0.01)})
+
+    'Create the project
+    Dim ModelName = ""
+    ' FileInfo.Name keeps the extension, unlike DocName below.
+    If doc.Name IsNot Nothing Then ModelName = New FileInfo(doc.Name).Name
+    Dim projectModel As New projectModelsModel(ModelName)
+
+    'Add Nodes
+    Dim RBTNodesObjects As List(Of RhinoObject) = New List(Of RhinoObject)
+    Try
+      RBTNodesObjects = RBT_NodeDataClass.GetExistingRBTNodes(doc)
+    Catch ex As Exception
+      MsgBox(ex.Message, vbExclamation, "RBT ERROR - GetExistingRBTNodes()")
+    End Try
+
+    For Each RBTNodeObj As RhinoObject In RBTNodesObjects
+      If RBTNodeObj.ObjectType = ObjectType.Point Then
+        Dim point_obj = TryCast(RBTNodeObj.Geometry, Rhino.Geometry.Point)
+        If point_obj Is Nothing Then
+          RhinoApp.WriteLine("RBT ERROR - while casting the object: " & RBTNodeObj.Id.ToString())
+          Continue For
+        End If
+        Dim RBTNodeData = RBT_NodeDataClass.GetRBTNodeData(RBTNodeObj)
+
+        ' Nodes without RBT data are left out of the Steel4 model and the RDM7 numbering.
+        If RBTNodeData Is Nothing Then Continue For
+        'add the new Node with its unique label
+        Try
+          projectModel.AddNode(RBTNodeData.ID, Steel4Tools.ToSteelString(point_obj.Location, doc.ModelUnitSystem, -1), "")
+        Catch ex As Exception
+          MsgBox(ex.Message, vbExclamation, "RBT ERROR - model.AddNode()")
+        End Try
+
+        Try
+          'Add the boundary condition to our structure model
+          projectModel.AddBoundaryConditions(New Integer() {RBTNodeData.ID}, RBTNodeData.TranslationX, RBTNodeData.TranslationY, RBTNodeData.TranslationZ, RBTNodeData.RotationX, RBTNodeData.RotationY, RBTNodeData.RotationZ, RBTNodeData.TranslationXVal, RBTNodeData.TranslationYVal, RBTNodeData.TranslationZVal, RBTNodeData.RotationXVal, RBTNodeData.RotationYVal, RBTNodeData.RotationZVal, RBTNodeObj.Name)
+        Catch ex As Exception
+          MsgBox(ex.Message, vbExclamation, "RBT ERROR - model.AddBoundaryConditions()")
+        End Try
+
+      Else
+        RhinoApp.WriteLine("RBT ERROR - This object is not a valid Node: " & RBTNodeObj.Id.ToString())
       End If
 
-      Dim ProjectFileObject = New project(projectMaterials, projectBeamProperties, projectModel, 1, "Created with Rhino Beam Tools")
+    Next
 
-      'Create NODE coordinate for text output in RDM7
-      Dim RDM7NodesList As List(Of String) = New List(Of String)
-      ' Maps each node ID to a consecutive RDM7 number starting at 1. Dictionary.Add throws
-      ' ArgumentException on a repeated ID, and this loop has no Try around it.
-      Dim RDM7NodeIDDictionary As Dictionary(Of Integer, Integer) = New Dictionary(Of Integer, Integer)
-      Dim StartValue = 1
-      For Each RBTNodeObj As RhinoObject In RBTNodesObjects
-        If RBTNodeObj.ObjectType = ObjectType.Point Then
-          Dim point_obj = TryCast(RBTNodeObj.Geometry, Rhino.Geometry.Point)
-          If point_obj Is Nothing Then
-            RhinoApp.WriteLine("RBT ERROR - while casting the object: " & RBTNodeObj.Id.ToString())
-            Continue For
-          End If
-          Dim RBTNodeData = RBT_NodeDataClass.GetRBTNodeData(RBTNodeObj)
-          If RBTNodeData Is Nothing Then Continue For
+    'Add Beams
+    Try
+      For Each ExistingBeam As RhinoObject In RBT_BeamDataClass.GetExistingRBTBeams(doc)
+        If ExistingBeam.ObjectType = ObjectType.Curve Then
+          Dim rbtb As RBT_BeamDataClass = RBT_BeamDataClass.GetRBTBeamData(ExistingBeam)
+          ' Steel4 takes the local Z vector, while the RDM7 output below takes the local Y vector.
+          projectModel.AddBeam(rbtb.Label, rbtb.Label1stNode, rbtb.Label2ndNode, 1, Steel4Tools.ToSteelString(rbtb.GetLocalVectorZ(), 15))
+        Else
+          RhinoApp.WriteLine("Error: This object is not a valid Beam: " & ExistingBeam.Id.ToString())
+        End If
+      Next
+    Catch ex As Exception
+      MsgBox(ex.Message, vbExclamation, "Error GetExistingRBTBeams()")
+    End Try
 
-          ' The position comes from the stored node data, not from point_obj.
-          RDM7NodesList.Add(RDM7_Point3DToNodeString(RBTNodeData.PointObj.PointGeometry.Location, StartValue, doc.ModelUnitSystem))
-          RDM7NodeIDDictionary.Add(RBTNodeData.ID, StartValue)
+
+    'Add the sets
+    For Each Sets As String In SetsList
+      Dim newSets As New List(Of Integer)
+      For Each ExistingBeam As RhinoObject In RBT_BeamDataClass.GetExistingRBTBeams(doc)
+        Dim rbtb As RBT_BeamDataClass = RBT_BeamDataClass.GetRBTBeamData(ExistingBeam)
+        If rbtb.Sets.Contains(Sets) Then
+          newSets.Add(rbtb.Label)
+        End If
+      Next
+      ' Steel4 sets list stored beam labels, not export positions.
+      projectModel.AddSet(newSets.ToArray, Sets, "#FFDAA520", 1)
+    Next
+
+    ' This runs before the save dialog, so an invalid model never prompts for a path.
+    If Not projectModel.IsValid() Then
+      MsgBox("The model must contain at least two nodes and one beam!", vbExclamation, "ERROR")
+      RBT_EventManagement.SetSelectDeselectEventsStatus(True)
+      Return Result.Failure
+    End If
+
+    Dim ProjectFileObject = New project(projectMaterials, projectBeamProperties, projectModel, 1, "Created with Rhino Beam Tools")
+
+    'Create NODE coordinate for text output in RDM7
+    Dim RDM7NodesList As List(Of String) = New List(Of String)
+    ' Maps each node ID to a consecutive RDM7 number starting at 1. Dictionary.Add throws
+    ' ArgumentException on a repeated ID, and this loop has no Try around it.
+    Dim RDM7NodeIDDictionary As Dictionary(Of Integer, Integer) = New Dictionary(Of Integer, Integer)
+    Dim StartValue = 1
+    For Each RBTNodeObj As RhinoObject In RBTNodesObjects
+      If RBTNodeObj.ObjectType = ObjectType.Point Then
+        Dim point_obj = TryCast(RBTNodeObj.Geometry, Rhino.Geometry.Point)
+        If point_obj Is Nothing Then
+          RhinoApp.WriteLine("RBT ERROR - while casting the object: " & RBTNodeObj.Id.ToString())
+          Continue For
+        End If
+        Dim RBTNodeData = RBT_NodeDataClass.GetRBTNodeData(RBTNodeObj)
+        If RBTNodeData Is Nothing Then Continue For
+
+        ' The position comes from the stored node data, not from point_obj.
+        RDM7NodesList.Add(RDM7_Point3DToNodeString(RBTNodeData.PointObj.PointGeometry.Location, StartValue, doc.ModelUnitSystem))
+        RDM7NodeIDDictionary.Add(RBTNodeData.ID, StartValue)
+        StartValue += 1
+      Else
+        RhinoApp.WriteLine("RBT ERROR - This object is not a valid Node: " & RBTNodeObj.Id.ToString())
+      End If
+    Next
+
+    'Create BEAM coordinate for text output in RDM7
+    Dim RDM7BeamList As List(Of String) = New List(Of String)
+    ' RDM7 numbers beams in their own sequence, so numbering starts again at 1 after the nodes.
+    StartValue = 1 'reinit the StartValue
+    'Add Beams
+    Try
+      For Each ExistingBeam As RhinoObject In RBT_BeamDataClass.GetExistingRBTBeams(doc)
+        If ExistingBeam.ObjectType = ObjectType.Curve Then
+          Dim rbtb As RBT_BeamDataClass = RBT_BeamDataClass.GetRBTBeamData(ExistingBeam)
+          ' Both node IDs must be keys in the map built above. A missing key throws
+          ' KeyNotFoundException, which the surrounding Catch turns into a message box, and the
+          ' remaining beams are not added.
+          RDM7BeamList.Add(RDM7_Point3DToBeamString(RDM7NodeIDDictionary(rbtb.Label1stNode), RDM7NodeIDDictionary(rbtb.Label2ndNode), rbtb.GetLocalVectorY(), StartValue, doc.ModelUnitSystem, rbtb.GetRDM7_BeamDoF(doc)))
           StartValue += 1
         Else
-          RhinoApp.WriteLine("RBT ERROR - This object is not a valid Node: " & RBTNodeObj.Id.ToString())
+          RhinoApp.WriteLine("Error: This object is not a valid Beam: " & ExistingBeam.Id.ToString())
         End If
       Next
+    Catch ex As Exception
+      MsgBox(ex.Message, vbExclamation, "Error GetExistingRBTBeams()")
+    End Try
 
-      'Create BEAM coordinate for text output in RDM7
-      Dim RDM7BeamList As List(Of String) = New List(Of String)
-      ' RDM7 numbers beams in their own sequence, so numbering starts again at 1 after the nodes.
-      StartValue = 1 'reinit the StartValue
-      'Add Beams
-      Try
-        For Each ExistingBeam As RhinoObject In RBT_BeamDataClass.GetExistingRBTBeams(doc)
-          If ExistingBeam.ObjectType = ObjectType.Curve Then
-            Dim rbtb As RBT_BeamDataClass = RBT_BeamDataClass.GetRBTBeamData(ExistingBeam)
-            ' Both node IDs must be keys in the map built above. A missing key throws
-            ' KeyNotFoundException, which the surrounding Catch turns into a message box, and the
-            ' remaining beams are not added.
-            RDM7BeamList.Add(RDM7_Point3DToBeamString(RDM7NodeIDDictionary(rbtb.Label1stNode), RDM7NodeIDDictionary(rbtb.Label2ndNode), rbtb.GetLocalVectorY(), StartValue, doc.ModelUnitSystem, rbtb.GetRDM7_BeamDoF(doc)))
-            StartValue += 1
-          Else
-            RhinoApp.WriteLine("Error: This object is not a valid Beam: " & ExistingBeam.Id.ToString())
-          End If
-        Next
-      Catch ex As Exception
-        MsgBox(ex.Message, vbExclamation, "Error GetExistingRBTBeams()")
-      End Try
+    ' Display a dialog box to select/create program file.
+    Dim DocName = "UnsavedDoc"
+    Dim DocPath As String = My.Computer.FileSystem.SpecialDirectories.MyDocuments
+    If doc.Path IsNot Nothing AndAlso Not String.IsNullOrEmpty(doc.Path) Then DocPath = New FileInfo(doc.Path).DirectoryName
+    ' Replace removes every ".3dm" in the name and is case-sensitive, so "Frame.3DM" keeps its
+    ' extension.
+    If doc.Name IsNot Nothing AndAlso Not String.IsNullOrEmpty(doc.Name) Then DocName = New FileInfo(doc.Name).Name.Replace(".3dm", "")
 
-      ' Display a dialog box to select/create program file.
-      Dim DocName = "UnsavedDoc"
-      Dim DocPath As String = My.Computer.FileSystem.SpecialDirectories.MyDocuments
-      If doc.Path IsNot Nothing AndAlso Not String.IsNullOrEmpty(doc.Path) Then DocPath = New FileInfo(doc.Path).DirectoryName
-      ' Replace removes every ".3dm" in the name and is case-sensitive, so "Frame.3DM" keeps its
-      ' extension.
-      If doc.Name IsNot Nothing AndAlso Not String.IsNullOrEmpty(doc.Name) Then DocName = New FileInfo(doc.Name).Name.Replace(".3dm", "")
-
-      ' The default path is kept only when the dialog returns OK, and then it is replaced by the
-      ' chosen name.
-      Dim ProjectFilePath As String = IO.Path.Combine(DocPath, DocName & ".steel")
-      Dim SaveFileBoxDialog As New System.Windows.Forms.SaveFileDialog With {
-          .DefaultExt = "steel",
-          .FilterIndex = 0,
-          .Filter = "Fichiers ""Steel4"" (*.steel)|*.steel|Fichiers ""Steel3"" (*.stw)|*.stw|Fichiers ""RDM6-RDM7"" (*.por)|*.por",
-          .Title = "Select Save Path",
-          .InitialDirectory = DocPath,
-          .CheckFileExists = False,
-          .AddExtension = True,
-          .FileName = DocName,
-          .CheckPathExists = True}
-      Dim SaveFileDialogResult As System.Windows.Forms.DialogResult = SaveFileBoxDialog.ShowDialog(SelteRenCommons_RH5.SelteRen.RhinoFunctions.RhinoMainWindowsRef)
-      If SaveFileDialogResult = System.Windows.Forms.DialogResult.OK Then
-        ProjectFilePath = SaveFileBoxDialog.FileName
-      Else
-        RhinoApp.WriteLine("Cancelled by user.")
-        RBT_EventManagement.SetSelectDeselectEventsStatus(True)
-        Return Result.Cancel
-      End If
-
-      'Save it
-      If New FileInfo(ProjectFilePath).Extension.ToLower = ".steel" Then
-        Try
-          ' Strips nil attributes from the serialized XML. Only an occurrence with a space on each
-          ' side matches.
-          Dim XmlObjectSerialised As String = ProjectFileObject.Serialize(SelteRen_DotNetExtensions.SerializationType.Xml).Replace(" xsi:nil=""true"" ", " ")
-          ' Encoding.Unicode writes UTF-16 little-endian with a byte order mark.
-          File.WriteAllText(ProjectFilePath, XmlObjectSerialised, System.Text.Encoding.Unicode)
-          RhinoApp.WriteLine("Done.")
-        Catch ex As Exception
-          RhinoApp.WriteLine("Failed - {0}", ex.Message)
-          RBT_EventManagement.SetSelectDeselectEventsStatus(True)
-          Return Result.Failure
-        End Try
-      ElseIf New FileInfo(ProjectFilePath).Extension.ToLower = ".stw" Then
-        ' False suppresses the UTF-8 byte order mark in the text formats.
-        Dim encoding As New System.Text.UTF8Encoding(False)
-        RhinoApp.WriteLine("Saving file as: {0}", ProjectFilePath)
-        Try
-          My.Computer.FileSystem.WriteAllText(ProjectFilePath, Steel3TextOutput, False, encoding)
-          RhinoApp.WriteLine("Done.")
-        Catch ex As Exception
-          RhinoApp.WriteLine("Failed - {0}", ex.Message)
-          RBT_EventManagement.SetSelectDeselectEventsStatus(True)
-          Return Result.Failure
-        End Try
-      ElseIf New FileInfo(ProjectFilePath).Extension.ToLower = ".por" Then
-        Dim encoding As New System.Text.UTF8Encoding(False)
-        RhinoApp.WriteLine("Saving file as: {0}", ProjectFilePath)
-        Try
-          Dim rdm7TextOutputFinal As String = RDM7_TextOutput(New FileInfo(ProjectFilePath).Name, RDM7NodesList, RDM7BeamList)
-          My.Computer.FileSystem.WriteAllText(ProjectFilePath, rdm7TextOutputFinal, False, encoding)
-          RhinoApp.WriteLine("Done.")
-        Catch ex As Exception
-          RhinoApp.WriteLine("Failed - {0}", ex.Message)
-          RBT_EventManagement.SetSelectDeselectEventsStatus(True)
-          Return Result.Failure
-        End Try
-      Else
-        RBT_EventManagement.SetSelectDeselectEventsStatus(True)
-        Return Result.Nothing
-      End If
-      'Start the External Software with the file
-
-      System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo() With {.FileName = ProjectFilePath, .UseShellExecute = True})
-
+    ' The default path is kept only when the dialog returns OK, and then it is replaced by the
+    ' chosen name.
+    Dim ProjectFilePath As String = IO.Path.Combine(DocPath, DocName & ".steel")
+    Dim SaveFileBoxDialog As New System.Windows.Forms.SaveFileDialog With {
+        .DefaultExt = "steel",
+        .FilterIndex = 0,
+        .Filter = "Fichiers ""Steel4"" (*.steel)|*.steel|Fichiers ""Steel3"" (*.stw)|*.stw|Fichiers ""RDM6-RDM7"" (*.por)|*.por",
+        .Title = "Select Save Path",
+        .InitialDirectory = DocPath,
+        .CheckFileExists = False,
+        .AddExtension = True,
+        .FileName = DocName,
+        .CheckPathExists = True}
+    Dim SaveFileDialogResult As System.Windows.Forms.DialogResult = SaveFileBoxDialog.ShowDialog(SelteRenCommons_RH5.SelteRen.RhinoFunctions.RhinoMainWindowsRef)
+    If SaveFileDialogResult = System.Windows.Forms.DialogResult.OK Then
+      ProjectFilePath = SaveFileBoxDialog.FileName
+    Else
+      RhinoApp.WriteLine("Cancelled by user.")
       RBT_EventManagement.SetSelectDeselectEventsStatus(True)
-      Return Result.Success
+      Return Result.Cancel
+    End If
+
+    'Save it
+    If New FileInfo(ProjectFilePath).Extension.ToLower = ".steel" Then
+      Try
+        ' Strips nil attributes from the serialized XML. Only an occurrence with a space on each
+        ' side matches.
+        Dim XmlObjectSerialised As String = ProjectFileObject.Serialize(SelteRen_DotNetExtensions.SerializationType.Xml).Replace(" xsi:nil=""true"" ", " ")
+        ' Encoding.Unicode writes UTF-16 little-endian with a byte order mark.
+        File.WriteAllText(ProjectFilePath, XmlObjectSerialised, System.Text.Encoding.Unicode)
+        RhinoApp.WriteLine("Done.")
+      Catch ex As Exception
+        RhinoApp.WriteLine("Failed - {0}", ex.Message)
+        RBT_EventManagement.SetSelectDeselectEventsStatus(True)
+        Return Result.Failure
+      End Try
+    ElseIf New FileInfo(ProjectFilePath).Extension.ToLower = ".stw" Then
+      ' False suppresses the UTF-8 byte order mark in the text formats.
+      Dim encoding As New System.Text.UTF8Encoding(False)
+      RhinoApp.WriteLine("Saving file as: {0}", ProjectFilePath)
+      Try
+        My.Computer.FileSystem.WriteAllText(ProjectFilePath, Steel3TextOutput, False, encoding)
+        RhinoApp.WriteLine("Done.")
+      Catch ex As Exception
+        RhinoApp.WriteLine("Failed - {0}", ex.Message)
+        RBT_EventManagement.SetSelectDeselectEventsStatus(True)
+        Return Result.Failure
+      End Try
+    ElseIf New FileInfo(ProjectFilePath).Extension.ToLower = ".por" Then
+      Dim encoding As New System.Text.UTF8Encoding(False)
+      RhinoApp.WriteLine("Saving file as: {0}", ProjectFilePath)
+      Try
+        Dim rdm7TextOutputFinal As String = RDM7_TextOutput(New FileInfo(ProjectFilePath).Name, RDM7NodesList, RDM7BeamList)
+        My.Computer.FileSystem.WriteAllText(ProjectFilePath, rdm7TextOutputFinal, False, encoding)
+        RhinoApp.WriteLine("Done.")
+      Catch ex As Exception
+        RhinoApp.WriteLine("Failed - {0}", ex.Message)
+        RBT_EventManagement.SetSelectDeselectEventsStatus(True)
+        Return Result.Failure
+      End Try
+    Else
+      RBT_EventManagement.SetSelectDeselectEventsStatus(True)
+      Return Result.Nothing
+    End If
+    'Start the External Software with the file
+
+    System.Diagnostics.Process.Start(New System.Diagnostics.ProcessStartInfo() With {.FileName = ProjectFilePath, .UseShellExecute = True})
+
+    RBT_EventManagement.SetSelectDeselectEventsStatus(True)
+    Return Result.Success
     Catch
       RBT_EventManagement.SetSelectDeselectEventsStatus(True)
       Throw
