@@ -25,15 +25,15 @@ Module RBT_BeamIntersectionSolver
         doc.Objects.UnselectAll(False)
         RBT_Common.CreateRBTLayers(doc)
         Dim iCount As Integer = 0
-        Dim bNewNodeAdded As Boolean = True
-        While bNewNodeAdded
-            bNewNodeAdded = BreakNextIntersection2(doc, Tolerance)
-            If bNewNodeAdded Then
+        Dim bBeamSplit As Boolean = True
+        While bBeamSplit
+            bBeamSplit = BreakNextIntersection(doc, Tolerance)
+            If bBeamSplit Then
                 iCount += 1
             End If
         End While
         ' iCount counts only the passes that returned True.
-        RhinoApp.WriteLine(CStr(iCount) & " beam intersections were fixed")
+        RhinoApp.WriteLine(iCount & " beam intersections were fixed")
         RBT_BeamDataClass.UpdateEveryBeamPositions(doc, 50)
 
         doc.Views.Redraw()
@@ -111,7 +111,7 @@ Module RBT_BeamIntersectionSolver
     ''' <summary>
     ''' Only the first listed entry is handled, since any split makes the rest of the list stale.
     ''' </summary>
-    Private Function BreakNextIntersection2(doc As RhinoDoc, Tolerance As Double) As Boolean
+    Private Function BreakNextIntersection(doc As RhinoDoc, Tolerance As Double) As Boolean
         Dim ListIntersectedBeams As List(Of IntersectedBeam) = FindBeamIntersections(doc, Tolerance)
         If ListIntersectedBeams.Count = 0 Then
             Return False
@@ -160,17 +160,17 @@ Module RBT_BeamIntersectionSolver
 
             If Not NextIntersectedBeam.SecondBeam Is Nothing Then
                 ' Same split for the second beam.
-                Dim ObjectAttributesForNewFirstBeam2 = NextIntersectedBeam.SecondBeam.Attributes.Duplicate()
+                Dim ObjectAttributesForNewSecondBeam2 = NextIntersectedBeam.SecondBeam.Attributes.Duplicate()
                 Dim NewRbtAttributes2 As RBT_BeamDataClass = Nothing
                 Try
-                    NewRbtAttributes2 = TryCast(ObjectAttributesForNewFirstBeam2.UserData.Find(GetType(RBT_BeamDataClass)), RBT_BeamDataClass)
+                    NewRbtAttributes2 = TryCast(ObjectAttributesForNewSecondBeam2.UserData.Find(GetType(RBT_BeamDataClass)), RBT_BeamDataClass)
                     NewRbtAttributes2.Label2ndNode = CInt(NodeLabel)
                     NewRbtAttributes2.Label = RBT_BeamDataClass.NextAvailableBeamLabel(doc)
                 Catch ex As Exception
                     NewRbtAttributes2 = Nothing
                 End Try
                 If NewRbtAttributes2 IsNot Nothing Then
-                    Dim addedObjSecond2 = doc.Objects.Find(doc.Objects.Add(NextIntersectedBeam.SecondBeam.DuplicateGeometry(), ObjectAttributesForNewFirstBeam2))
+                    Dim addedObjSecond2 = doc.Objects.Find(doc.Objects.Add(NextIntersectedBeam.SecondBeam.DuplicateGeometry(), ObjectAttributesForNewSecondBeam2))
                     DirectCast(addedObjSecond2, CurveObject).CurveGeometry.SetEndPoint(NextIntersectedBeam.Intersection)
                     addedObjSecond2.CommitChanges()
                 End If

@@ -82,8 +82,8 @@ Public Class RBT_Export
     Try
       For Each ExistingBeam As RhinoObject In RBT_BeamDataClass.GetExistingRBTBeams(doc)
         If ExistingBeam.ObjectType = ObjectType.Curve Then
-          Dim NodeID = BeamsGenerateTextOutput(ExistingBeam, Nodeslist, Steel3TextOutput)
-          BeamList.Add(NodeID)
+          Dim BeamLabel = BeamsGenerateTextOutput(ExistingBeam, Nodeslist, Steel3TextOutput)
+          BeamList.Add(BeamLabel)
         Else
           RhinoApp.WriteLine("Error: This object is not a valid Beam: " & ExistingBeam.Id.ToString())
         End If
@@ -103,12 +103,12 @@ Public Class RBT_Export
       MsgBox(ex.Message, vbExclamation, "Error GetExistingRBTBeamSets()")
     End Try
 
-    For Each Sets As String In SetsList
+    For Each SetName As String In SetsList
       Steel3TextOutput &= "[Blkd]" & vbCrLf
-      Steel3TextOutput &= Sets & vbCrLf
+      Steel3TextOutput &= SetName & vbCrLf
       For Each ExistingBeam As RhinoObject In RBT_BeamDataClass.GetExistingRBTBeams(doc)
         Dim rbtb As RBT_BeamDataClass = RBT_BeamDataClass.GetRBTBeamData(ExistingBeam)
-        If rbtb.Sets.Contains(Sets) Then
+        If rbtb.Sets.Contains(SetName) Then
           ' This writes the beam's export position from BeamList, not its stored label. The Steel4
           ' sets below use the stored label instead.
           Steel3TextOutput &= BeamList.IndexOf(rbtb.Label.ToString()).ToString() & vbCrLf
@@ -194,16 +194,16 @@ Public Class RBT_Export
 
 
     'Add the sets
-    For Each Sets As String In SetsList
-      Dim newSets As New List(Of Integer)
+    For Each SetName As String In SetsList
+      Dim SetBeamLabels As New List(Of Integer)
       For Each ExistingBeam As RhinoObject In RBT_BeamDataClass.GetExistingRBTBeams(doc)
         Dim rbtb As RBT_BeamDataClass = RBT_BeamDataClass.GetRBTBeamData(ExistingBeam)
-        If rbtb.Sets.Contains(Sets) Then
-          newSets.Add(rbtb.Label)
+        If rbtb.Sets.Contains(SetName) Then
+          SetBeamLabels.Add(rbtb.Label)
         End If
       Next
       ' Steel4 sets list stored beam labels, not export positions.
-      projectModel.AddSet(newSets.ToArray, Sets, "#FFDAA520", 1)
+      projectModel.AddSet(SetBeamLabels.ToArray, SetName, "#FFDAA520", 1)
     Next
 
     ' This runs before the save dialog, so an invalid model never prompts for a path.

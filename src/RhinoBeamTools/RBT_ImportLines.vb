@@ -36,7 +36,7 @@ Public Class RBT_ImportLines
         RBT_Common.CreateRBTLayers(doc)
         ' Only curves are offered for selection. The custom filter below also rejects objects
         ' carrying beam data.
-        Const UnWantedGeomTypes As Rhino.DocObjects.ObjectType = Rhino.DocObjects.ObjectType.Curve
+        Const WantedGeomTypes As Rhino.DocObjects.ObjectType = Rhino.DocObjects.ObjectType.Curve
         ' Distance used both for curve-curve intersections and for catching nodes that lie on a
         ' curve. A node within 0.1 of a curve splits it at the closest point.
         Dim IntersectTolerance As Double = 0.1
@@ -49,7 +49,7 @@ Public Class RBT_ImportLines
         Dim geom As New List(Of Rhino.DocObjects.RhinoObject)
         Dim gs As New Rhino.Input.Custom.GetObject
         gs.SetCommandPrompt("Please select the lines to import")
-        gs.GeometryFilter = UnWantedGeomTypes
+        gs.GeometryFilter = WantedGeomTypes
         gs.SetCustomGeometryFilter(AddressOf LineAndPolylinesAndCurvesGeometryFilter)
         gs.GetMultiple(1, 0)
         gs.EnablePreSelect(True, True)
@@ -339,16 +339,16 @@ Public Class RBT_ImportLines
             For Each SubCurve As Rhino.Geometry.Curve In MyCurves
                 If SubCurve.IsLinear = True Then
 
-                    Dim Tmp1 As Rhino.DocObjects.RhinoObject = Nothing
-                    If RBT_NodeDataClass.FindNodeAtLocation(doc, SubCurve.PointAtStart, Tmp1, Nothing, 0.1) = False Then
-                        Tmp1 = RBT_AddNode.AddNode(doc, SubCurve.PointAtStart, True, Nothing)
+                    Dim nStart As Rhino.DocObjects.RhinoObject = Nothing
+                    If RBT_NodeDataClass.FindNodeAtLocation(doc, SubCurve.PointAtStart, nStart, Nothing, 0.1) = False Then
+                        nStart = RBT_AddNode.AddNode(doc, SubCurve.PointAtStart, True, Nothing)
                     End If
-                    Dim Tmp2 As Rhino.DocObjects.RhinoObject = Nothing
-                    If RBT_NodeDataClass.FindNodeAtLocation(doc, SubCurve.PointAtEnd, Tmp2, Nothing, 0.1) = False Then
-                        Tmp2 = RBT_AddNode.AddNode(doc, SubCurve.PointAtEnd, True, Nothing)
+                    Dim nEnd As Rhino.DocObjects.RhinoObject = Nothing
+                    If RBT_NodeDataClass.FindNodeAtLocation(doc, SubCurve.PointAtEnd, nEnd, Nothing, 0.1) = False Then
+                        nEnd = RBT_AddNode.AddNode(doc, SubCurve.PointAtEnd, True, Nothing)
                     End If
 
-                    RBT_BeamDataClass.AddBeamObject(doc, Tmp1, Tmp2, True)
+                    RBT_BeamDataClass.AddBeamObject(doc, nStart, nEnd, True)
 
 
                 Else
@@ -358,16 +358,16 @@ Public Class RBT_ImportLines
         Else
             If FeedBack = True Then Rhino.RhinoApp.WriteLine("Error 32 - DrawBeamsOnPolyline() [Polyline is not segmented] ")
 
-            Dim Tmp1 As Rhino.DocObjects.RhinoObject = Nothing
-            If RBT_NodeDataClass.FindNodeAtLocation(doc, MyPolyline.PointAtStart, Tmp1, Nothing, 0.1) = False Then
-                Tmp1 = RBT_AddNode.AddNode(doc, MyPolyline.PointAtStart, True, Nothing)
+            Dim nStart As Rhino.DocObjects.RhinoObject = Nothing
+            If RBT_NodeDataClass.FindNodeAtLocation(doc, MyPolyline.PointAtStart, nStart, Nothing, 0.1) = False Then
+                nStart = RBT_AddNode.AddNode(doc, MyPolyline.PointAtStart, True, Nothing)
             End If
-            Dim Tmp2 As Rhino.DocObjects.RhinoObject = Nothing
-            If RBT_NodeDataClass.FindNodeAtLocation(doc, MyPolyline.PointAtEnd, Tmp2, Nothing, 0.1) = False Then
-                Tmp2 = RBT_AddNode.AddNode(doc, MyPolyline.PointAtEnd, True, Nothing)
+            Dim nEnd As Rhino.DocObjects.RhinoObject = Nothing
+            If RBT_NodeDataClass.FindNodeAtLocation(doc, MyPolyline.PointAtEnd, nEnd, Nothing, 0.1) = False Then
+                nEnd = RBT_AddNode.AddNode(doc, MyPolyline.PointAtEnd, True, Nothing)
             End If
 
-            RBT_BeamDataClass.AddBeamObject(doc, Tmp1, Tmp2, True)
+            RBT_BeamDataClass.AddBeamObject(doc, nStart, nEnd, True)
 
         End If
 

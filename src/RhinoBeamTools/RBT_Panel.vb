@@ -967,7 +967,7 @@ Public Class RBT_Panel
         End If
 
         'variables
-        Dim actionname As String = ListBoxSets.SelectedItem.ToString
+        Dim setname As String = ListBoxSets.SelectedItem.ToString
 
         'gets which button was clicked
         Dim filter As RBT_BeamDataClass.GetBeamObject.FilterType = RBT_BeamDataClass.GetBeamObject.FilterType.None
@@ -987,7 +987,7 @@ Public Class RBT_Panel
         ' trigger panel updates.
         RBT_EventManagement.SetSelectDeselectEventsStatus(False)
 
-        Dim targetBeamList As List(Of RhinoObject) = RBT_BeamDataClass.FindBeamsBySet(doc, actionname)
+        Dim targetBeamList As List(Of RhinoObject) = RBT_BeamDataClass.FindBeamsBySet(doc, setname)
 
         'give visual clue on all objects from the same set
         doc.Objects.UnselectAll(False)
@@ -1002,7 +1002,7 @@ Public Class RBT_Panel
         'call new object selection of objects that match a certain set name
         Dim newsubset = New RBT_BeamDataClass.GetBeamObject(targetBeamList, filter)
 
-        newsubset.SetCommandPrompt("Please select the beams you want to add to the set """ & actionname & """:")
+        newsubset.SetCommandPrompt("Please select the beams you want to add to the set """ & setname & """:")
 
 
         newsubset.GroupSelect = False
@@ -1019,13 +1019,13 @@ Public Class RBT_Panel
                 Dim rbtobj As RBT_BeamDataClass = RBT_BeamDataClass.GetRBTBeamData(objref.Object)
 
                 If sender Is ButtonAddBeamsToSet Then
-                    rbtobj.AddToSet(actionname)
+                    rbtobj.AddToSet(setname)
 
                     rbtobj.WriteToObject(objref.Object)
 
                 ElseIf sender Is ButtonRemoveBeamsFromSet Then
 
-                    rbtobj.RemoveFromSet(actionname)
+                    rbtobj.RemoveFromSet(setname)
                     rbtobj.WriteToObject(objref.Object)
 
                 End If
@@ -1044,7 +1044,7 @@ Public Class RBT_Panel
 
 
         'reselect items of the set after modification
-        RBT_BeamDataClass.SelectBeamsBySet(doc, actionname)
+        RBT_BeamDataClass.SelectBeamsBySet(doc, setname)
 
         RBT_EventManagement.SetSelectDeselectEventsStatus(EventHandlerEnabled)
 
