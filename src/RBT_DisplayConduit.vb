@@ -32,7 +32,7 @@ Public Class RBT_DisplayConduit
     ''' Nothing is drawn until the plug-in instance exists.
     ''' </summary>
     Protected Overrides Sub PostDrawObjects(e As DrawEventArgs)
-        'Object..ReferenceEquals - check if object is already loaded
+        'Object.ReferenceEquals - check if object is already loaded
         If Object.ReferenceEquals(RBT, Nothing) Then Return
 
         ' Overlay items stay visible even behind model geometry. This depth mode remains set for

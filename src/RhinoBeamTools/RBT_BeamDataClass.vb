@@ -112,7 +112,7 @@ Public Class RBT_BeamDataClass
 
 #End Region
 
-#Region "NEW启动"
+#Region "NEW"
     ''' <summary>
     ''' initiates the class
     ''' </summary>
@@ -120,7 +120,7 @@ Public Class RBT_BeamDataClass
         Me.CurveObj = Nothing
         ' Rhino builds user data through this parameterless constructor when it reads a file, and
         ' Read then overwrites every field. The label scan here runs against the active document.
-        Me.Label = Me.NextAvailableBeamLabel(Rhino.RhinoDoc.ActiveDoc)
+        Me.Label = NextAvailableBeamLabel(Rhino.RhinoDoc.ActiveDoc)
         Me.Label1stNode = -1
         Me.Label2ndNode = -1
         Me.Angle = 0
@@ -146,7 +146,7 @@ Public Class RBT_BeamDataClass
         Me.CurveObj = Nothing
         ' A label of -1 means the next free label is taken from the document.
         If Label = -1 Then
-            Me.Label = Me.NextAvailableBeamLabel(doc)
+            Me.Label = NextAvailableBeamLabel(doc)
         Else
             Me.Label = Label
         End If
@@ -280,8 +280,7 @@ Public Class RBT_BeamDataClass
         v = v * LineLength
         Dim _pt = Me.LocalAxesOrigin
         _pt.Transform(Transform.Translation(v))
-        Dim _line = New Line(Me.LocalAxesOrigin, _pt)
-        Return _line
+        Return New Line(Me.LocalAxesOrigin, _pt)
     End Function
 
     ''' <summary>
@@ -293,8 +292,7 @@ Public Class RBT_BeamDataClass
         v = v * LineLength
         Dim _pt = Me.LocalAxesOrigin
         _pt.Transform(Transform.Translation(v))
-        Dim _line = New Line(Me.LocalAxesOrigin, _pt)
-        Return _line
+        Return New Line(Me.LocalAxesOrigin, _pt)
     End Function
 
     ''' <summary>
@@ -306,8 +304,7 @@ Public Class RBT_BeamDataClass
         v = v * LineLength
         Dim _pt = Me.LocalAxesOrigin
         _pt.Transform(Transform.Translation(v))
-        Dim _line = New Line(Me.LocalAxesOrigin, _pt)
-        Return _line
+        Return New Line(Me.LocalAxesOrigin, _pt)
     End Function
 
     ''' <summary>
@@ -652,13 +649,13 @@ Public Class RBT_BeamDataClass
         ' Adds every existing beam that touches one of the given nodes, once: a beam already in
         ' the list is not added again, so the limit check below counts each beam once.
         _BeamList.AddRange(BeamObjList)
-        For Each _BoxObj In ExistingBeams
-            If _BeamList.Contains(_BoxObj) Then Continue For
-            Dim _BeamData As RBT_BeamDataClass = GetRBTBeamData(_BoxObj)
+        For Each _ExistingBeamObj In ExistingBeams
+            If _BeamList.Contains(_ExistingBeamObj) Then Continue For
+            Dim _BeamData As RBT_BeamDataClass = GetRBTBeamData(_ExistingBeamObj)
             For Each _node In NodeObjList
                 Dim _NodeData = RBT_NodeDataClass.GetRBTNodeData(_node)
                 If _NodeData.ID = _BeamData.Label1stNode OrElse _NodeData.ID = _BeamData.Label2ndNode Then
-                    _BeamList.Add(_BoxObj)
+                    _BeamList.Add(_ExistingBeamObj)
                     Exit For
                 End If
             Next
@@ -815,7 +812,7 @@ Public Class RBT_BeamDataClass
         _AllBeams = RBT_BeamDataClass.GetExistingRBTBeams(doc)
         'Finally, we can procced with duplicated detection-destruction
         '---------------------------------------------------------------
-        Dim _List1 As New List(Of Integer)
+        Dim _BeamLabels As New List(Of Integer)
         Dim _ListDuplicated As New List(Of Integer)
         'Retrieve the list of beams labels
         For Each _BeamObj In _AllBeams
@@ -823,10 +820,10 @@ Public Class RBT_BeamDataClass
             Dim _beDa As RBT_BeamDataClass = RBT_BeamDataClass.GetRBTBeamData(_BeamObj)
 
             ' A label is recorded as duplicated from its second occurrence onward.
-            If _List1.Contains(_beDa.Label) Then
+            If _BeamLabels.Contains(_beDa.Label) Then
                 _ListDuplicated.Add(_beDa.Label)
             Else
-                _List1.Add(_beDa.Label)
+                _BeamLabels.Add(_beDa.Label)
             End If
         Next
         'Now we have to fill a list with every beam that have the same label
@@ -869,7 +866,7 @@ Public Class RBT_BeamDataClass
 
         'finally, parse each object in the model near the input Nodes
         Dim IsthereAnyErrors = False
-        For Each _Beam As Object In Beams
+        For Each _Beam As RhinoObject In Beams
             Dim _BeamCurve = TryCast(_Beam.Geometry, LineCurve)
             If _BeamCurve Is Nothing Then
                 IsthereAnyErrors = True
@@ -1022,9 +1019,9 @@ Public Class RBT_BeamDataClass
         'parse every beam objects
         For Each BeamObj In GetExistingRBTBeams(doc)
             'get beamdata
-            Dim _NodeData = GetRBTBeamData(BeamObj)
+            Dim _BeamData = GetRBTBeamData(BeamObj)
             'check if this beam correspond to the set
-            If _NodeData.Sets.Contains(SetName) Then
+            If _BeamData.Sets.Contains(SetName) Then
                 _Result.Add(BeamObj)
             End If
         Next
@@ -1049,9 +1046,9 @@ Public Class RBT_BeamDataClass
         'parse every beam objects
         For Each BeamObj In GetExistingRBTBeams(doc)
             'get beamdata
-            Dim _NodeData = GetRBTBeamData(BeamObj)
+            Dim _BeamData = GetRBTBeamData(BeamObj)
             'check if this beam correspond to the set
-            If _NodeData.Sets.Contains(SetName) Then
+            If _BeamData.Sets.Contains(SetName) Then
                 ' Only the beams of the set are left selected.
                 BeamObj.Select(True, True, False, True, True, True)
             End If
@@ -1299,7 +1296,7 @@ Public Class RBT_BeamDataClass
         ''' This function let the user click on every possible object
         ''' </summary>
         Public Shared Function UserSelectBeams() As List(Of RhinoObject)
-            Dim _nodeObjects As New List(Of RhinoObject)
+            Dim _beamObjects As New List(Of RhinoObject)
 
             Dim _gn As New GetBeamObject
             _gn.SetCommandPrompt("Please select the beams")
@@ -1311,10 +1308,10 @@ Public Class RBT_BeamDataClass
 
             If _gn.CommandResult = Rhino.Commands.Result.Success Then
                 For Each ObjRef As Rhino.DocObjects.ObjRef In _gn.Objects
-                    _nodeObjects.Add(ObjRef.Object)
+                    _beamObjects.Add(ObjRef.Object)
                 Next
             End If
-            Return _nodeObjects
+            Return _beamObjects
 
         End Function
 

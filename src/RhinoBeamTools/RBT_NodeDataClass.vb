@@ -9,9 +9,7 @@ Imports Rhino.Input
 Imports Rhino.Input.Custom
 Imports Rhino.UI
 Imports SelteRenCommons_RH5.SelteRen.RhinoFunctions
-Imports SelteRenCommons_RH5.SelteRen.GeneralFunctions
 Imports Ext_BeamCalculation.RhinoBeamTools.RBT_Common
-Imports Ext_BeamCalculation.RhinoBeamTools.RBT_CommonUI
 Imports Ext_BeamCalculation.RhinoBeamTools.RBT_BeamDataClass
 
 Namespace RhinoBeamTools
@@ -632,13 +630,13 @@ Public Class RBT_NodeDataClass
     ''' </summary>
     Public Function GetRDM7_NodeDoF() As String
         Dim NodeDof As String
-        If CShort(RotationX) = 0 AndAlso CShort(RotationY) = 0 AndAlso CShort(RotationZ) = 0 AndAlso CShort(TranslationX) = 0 AndAlso CShort(TranslationY) = 0 AndAlso CShort(TranslationZ) = 0 Then
+        If RotationX = ConstraintType.fixed AndAlso RotationY = ConstraintType.fixed AndAlso RotationZ = ConstraintType.fixed AndAlso TranslationX = ConstraintType.fixed AndAlso TranslationY = ConstraintType.fixed AndAlso TranslationZ = ConstraintType.fixed Then
             NodeDof = "RI"
-        ElseIf RotationX = ConstraintType.free AndAlso RotationY = ConstraintType.free AndAlso RotationZ = ConstraintType.free AndAlso CShort(TranslationX) = 0 AndAlso CShort(TranslationY) = 0 AndAlso CShort(TranslationZ) = 0 Then
+        ElseIf RotationX = ConstraintType.free AndAlso RotationY = ConstraintType.free AndAlso RotationZ = ConstraintType.free AndAlso TranslationX = ConstraintType.fixed AndAlso TranslationY = ConstraintType.fixed AndAlso TranslationZ = ConstraintType.fixed Then
             NodeDof = "RO"
-        ElseIf CShort(RotationX) = 0 AndAlso RotationY = ConstraintType.free AndAlso CShort(RotationZ) = 0 AndAlso CShort(TranslationX) = 0 AndAlso CShort(TranslationY) = 0 AndAlso CShort(TranslationZ) = 0 Then
+        ElseIf RotationX = ConstraintType.fixed AndAlso RotationY = ConstraintType.free AndAlso RotationZ = ConstraintType.fixed AndAlso TranslationX = ConstraintType.fixed AndAlso TranslationY = ConstraintType.fixed AndAlso TranslationZ = ConstraintType.fixed Then
             NodeDof = "PY"
-        ElseIf CShort(RotationX) = 0 AndAlso CShort(RotationY) = 0 AndAlso RotationZ = ConstraintType.free AndAlso CShort(TranslationX) = 0 AndAlso CShort(TranslationY) = 0 AndAlso CShort(TranslationZ) = 0 Then
+        ElseIf RotationX = ConstraintType.fixed AndAlso RotationY = ConstraintType.fixed AndAlso RotationZ = ConstraintType.free AndAlso TranslationX = ConstraintType.fixed AndAlso TranslationY = ConstraintType.fixed AndAlso TranslationZ = ConstraintType.fixed Then
             NodeDof = "PZ"
         Else
             NodeDof = "NU"
@@ -884,14 +882,12 @@ Public Class RBT_NodeDataClass
             If _NodeLayerIndex < 0 Then
                 Return False
             End If
-            Dim BeamPt As RhinoObject = Nothing
-            BeamPt = rhObject
-            If Not BeamPt Is Nothing AndAlso Not geometry Is Nothing Then
-                Dim PointData As Point = TryCast(BeamPt.Geometry, Point)
-                Dim NodeData As RBT_NodeDataClass = RBT_NodeDataClass.GetRBTNodeData(BeamPt)
+            If Not rhObject Is Nothing AndAlso Not geometry Is Nothing Then
+                Dim PointData As Point = TryCast(rhObject.Geometry, Point)
+                Dim NodeData As RBT_NodeDataClass = RBT_NodeDataClass.GetRBTNodeData(rhObject)
                 ' Any node data is enough here, so a point with label -1 on the nodes layer can
                 ' still be picked.
-                If Not PointData Is Nothing AndAlso _NodeLayerIndex = BeamPt.Attributes.LayerIndex AndAlso Not NodeData Is Nothing Then
+                If Not PointData Is Nothing AndAlso _NodeLayerIndex = rhObject.Attributes.LayerIndex AndAlso Not NodeData Is Nothing Then
                     Return True
                 End If
             End If

@@ -293,7 +293,7 @@ Public Class projectModelBcCasesBcCase
             ' being created.
             IndexOfExestingBC = BoundaryConditions.FindIndex(Function(i As projectModelBcCasesBcCaseBC) i.rx.type = RX.ToString AndAlso
                                                                  i.ry.type = RY.ToString AndAlso
-                                                                 i.rz.type.ToString = RZ.ToString AndAlso
+                                                                 i.rz.type = RZ.ToString AndAlso
                                                                  i.rx.value.Equals(RXValue) AndAlso
                                                                  i.ry.value.Equals(RYValue) AndAlso
                                                                  i.rz.value.Equals(RZValue) AndAlso

@@ -17,8 +17,7 @@ Module Steel4Tools
             MsgBox(String.Format("{0} is missing.", FilePath), MsgBoxStyle.Exclamation, "RBT ERROR")
             Return Nothing
         End If
-        Dim Materials As projectMaterial() = IO.File.ReadAllText(FilePath).Deserialize(Of projectMaterial())("Impossible to read the data", False, SerializationType.Xml)
-        Return Materials
+        Return IO.File.ReadAllText(FilePath).Deserialize(Of projectMaterial())("Impossible to read the data", False, SerializationType.Xml)
     End Function
 
 
