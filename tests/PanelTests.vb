@@ -86,7 +86,7 @@ Public Class PanelTests
     End Sub
 #End Region
 
-#Region "Jobs"
+#Region "Panel tabs, selection, overlay and saved data"
     <Fact>
     Public Sub NodesTabShowsVariousAndWritesDoFsToEverySelectedNode()
         OnUi(Sub(doc)
@@ -253,7 +253,7 @@ Public Class PanelTests
     End Sub
 #End Region
 
-#Region "Rules"
+#Region "Constraint codes, local axes, DoF edits and set names"
     <Fact>
     Public Sub NodeConstraintCodesNameFourPatternsWithTheirColoursAndDigitsOtherwise()
         OnUi(Sub(doc)
